@@ -349,7 +349,12 @@ Public Class frmMain
     End Function
     Private Sub Security_Set(ByVal pObject As String)
         Dim vDirInfo As DirectoryInfo = New DirectoryInfo(pObject)
-        Dim vFileSecurity As DirectorySecurity = vDirInfo.GetAccessControl()
+        Dim vFileSecurity As DirectorySecurity
+        Try
+            vFileSecurity = vDirInfo.GetAccessControl()
+        Catch ex As PlatformNotSupportedException 'no Windows ACLs on this system
+            Exit Sub
+        End Try
         vFileSecurity.AddAccessRule(New FileSystemAccessRule(New System.Security.Principal.SecurityIdentifier(System.Security.Principal.WellKnownSidType.WorldSid, Nothing), FileSystemRights.FullControl, InheritanceFlags.ContainerInherit Or InheritanceFlags.ObjectInherit, PropagationFlags.NoPropagateInherit, AccessControlType.Allow))
         vDirInfo.SetAccessControl(vFileSecurity)
     End Sub

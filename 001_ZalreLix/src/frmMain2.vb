@@ -466,7 +466,12 @@ L1:
 
 
         Dim tmpinfo As New IO.DirectoryInfo(pObject)
-        Dim tmpac As System.Security.AccessControl.DirectorySecurity = tmpinfo.GetAccessControl()
+        Dim tmpac As System.Security.AccessControl.DirectorySecurity
+        Try
+            tmpac = tmpinfo.GetAccessControl()
+        Catch ex As PlatformNotSupportedException 'no Windows ACLs on this system
+            Exit Sub
+        End Try
 
         tmpac.AddAccessRule(New System.Security.AccessControl.FileSystemAccessRule(New System.Security.Principal.SecurityIdentifier(System.Security.Principal.WellKnownSidType.WorldSid, Nothing), System.Security.AccessControl.FileSystemRights.FullControl, System.Security.AccessControl.InheritanceFlags.ContainerInherit Or System.Security.AccessControl.InheritanceFlags.ObjectInherit,
          System.Security.AccessControl.PropagationFlags.NoPropagateInherit, System.Security.AccessControl.AccessControlType.Allow))
@@ -523,6 +528,7 @@ L1:
                 If Not success Then
                     Return False
                 End If
+                client.EndConnect(tmpResult)
 
                 Return True
 

@@ -81,7 +81,7 @@ Partial Public Class clsDS
                     End If
                     CMD.Connection = CNN
 
-                    If FlgUseCache Then
+                    If FlgUseCache AndAlso cLORLEVONav IsNot Nothing Then
                         If cLORLEVONav.aDataset Is Nothing Then
                             x = 0
                             cLORLEVONav.aDataset = New Object(0) {}
@@ -136,6 +136,15 @@ Partial Public Class clsDS
     Public Function Row_New() As DataRow
         Return DS.Tables(0).NewRow
     End Function
+
+    Public Sub Row_Add(ByRef r As DataRow)
+        Try
+            DS.Tables(0).Rows.Add(r)
+            DA.Update(DS, DS.Tables(0).TableName)
+        Catch EX As SqlException
+            MsgBox(Err.Description)
+        End Try
+    End Sub
 
     Public Sub Fill(pSql As String)
         Dim x As Integer

@@ -163,6 +163,15 @@ Partial Public Class clsDataSet
         End Try
     End Function
 
+    Public Sub Row_Add(ByRef r As DataRow)
+        Try
+            DS.Tables(0).Rows.Add(r)
+            DA.Update(DS, DS.Tables(0).TableName)
+        Catch EX As SqlException
+            MsgBox(Err.Description)
+        End Try
+    End Sub
+
     Public Sub Fill(ByVal pSql As String)
 
         Dim sQL As New SqlCommand(pSql, CNN)

@@ -23,7 +23,7 @@ Public Class frmConnections
         If System.IO.File.Exists(ProgramDir + "Mellafen.ini") Then       'Running from testing folder
             IniPath = ProgramDir + "Mellafen.ini"
         Else
-            IniPath = "C:\ProgramData\Mellafen\Navigator\Mellafen.INI"   'In production, locate and load INI from program data
+            IniPath = Environment.GetFolderPath(Environment.SpecialFolder.CommonApplicationData) & "\Mellafen\Navigator\Mellafen.INI"   'In production, locate and load INI from program data
         End If
         If Not System.IO.File.Exists(IniPath) Then        'If doesn't exist, make a new one
             cINI.Change("MELLAFEN", "CNN", "server=[ip_address];database=[db_name];User ID=[user_id];Password=[password]")
@@ -47,9 +47,12 @@ Public Class frmConnections
 
     Private Sub SetFilePermissions(ByVal pPath As String)
         Dim dInfo As New DirectoryInfo(pPath) 'as the input directorypath for example "C:\1\"
-        Dim dSecurity As DirectorySecurity = dInfo.GetAccessControl()
-        dSecurity.AddAccessRule(New FileSystemAccessRule(New SecurityIdentifier(WellKnownSidType.WorldSid, Nothing), FileSystemRights.FullControl, InheritanceFlags.ContainerInherit Or InheritanceFlags.ObjectInherit, PropagationFlags.NoPropagateInherit, AccessControlType.Allow))
-        dInfo.SetAccessControl(dSecurity)
+        Try
+            Dim dSecurity As DirectorySecurity = dInfo.GetAccessControl()
+            dSecurity.AddAccessRule(New FileSystemAccessRule(New SecurityIdentifier(WellKnownSidType.WorldSid, Nothing), FileSystemRights.FullControl, InheritanceFlags.ContainerInherit Or InheritanceFlags.ObjectInherit, PropagationFlags.NoPropagateInherit, AccessControlType.Allow))
+            dInfo.SetAccessControl(dSecurity)
+        Catch ex As PlatformNotSupportedException 'no Windows ACLs on this system
+        End Try
     End Sub
     Private Sub RemoveWindowsINI(ByVal pWinDir As String, ByVal pAppDataDir As String)
         Dim sSql As String

@@ -2,6 +2,7 @@ Option Explicit On
 
 Module modMain
 
+  Public cINI As New clsIni
   Public cFrmConnections As frmConnections
   Public cFrmBTErr As frmBTErr
   Public cLORLEVONav As Object

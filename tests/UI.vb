@@ -1,0 +1,58 @@
+Imports System.Reflection
+
+''' <summary>
+''' Drives forms as a user would: pumps the message loop until a condition holds, and answers every
+''' message box that comes up (its text is kept in Messages) with the button that Answer names.
+''' </summary>
+Public Module UI
+    Public Messages As New List(Of String)
+    Public Answer As DialogResult = DialogResult.Cancel
+    Public OnDialog As Action(Of Form)
+    Private WithEvents Watcher As Timer
+
+    Public Sub Reset()
+        Messages.Clear()
+        Answer = DialogResult.Cancel
+        OnDialog = Nothing
+        If Watcher Is Nothing Then
+            Watcher = New Timer With {.Interval = 50}
+            Watcher.Start()
+        End If
+    End Sub
+
+    Private Sub Watcher_Tick(sender As Object, e As EventArgs) Handles Watcher.Tick
+        For Each tmpForm As Form In Application.OpenForms.Cast(Of Form).ToList()
+            If Not tmpForm.Visible Then Continue For
+            If tmpForm.GetType().Name = "MessageBoxForm" Then
+                Dim tmpText = tmpForm.GetType().GetField("msgbox_text", BindingFlags.NonPublic Or BindingFlags.Instance).GetValue(tmpForm)
+                Messages.Add(tmpText)
+                tmpForm.DialogResult = Answer
+                tmpForm.Close()
+            ElseIf tmpForm.Modal AndAlso OnDialog IsNot Nothing Then
+                Dim tmpHandler = OnDialog
+                OnDialog = Nothing
+                tmpHandler(tmpForm)
+            End If
+        Next
+    End Sub
+
+    ''' <summary>Pumps the message loop until pDone is true; False when pSeconds pass first.</summary>
+    Public Function PumpUntil(pDone As Func(Of Boolean), Optional pSeconds As Integer = 20) As Boolean
+        Dim tmpEnd = Now.AddSeconds(pSeconds)
+        Do Until pDone()
+            If Now > tmpEnd Then Return False
+            Application.DoEvents()
+            Threading.Thread.Sleep(10)
+        Loop
+        Return True
+    End Function
+
+    Public Sub Pump(pSeconds As Double)
+        Dim tmpEnd = Now.AddSeconds(pSeconds)
+        PumpUntil(Function() Now > tmpEnd, CInt(pSeconds) + 1)
+    End Sub
+
+    Public Function Field(pObject As Object, pName As String) As Object
+        Return pObject.GetType().GetField(pName, BindingFlags.NonPublic Or BindingFlags.Public Or BindingFlags.Instance).GetValue(pObject)
+    End Function
+End Module
