@@ -1,0 +1,57 @@
+-- The tables that the Navigator sign-on (and its audit log) reads and writes.
+CREATE TABLE Config (
+    Type NVARCHAR(50) NOT NULL PRIMARY KEY,
+    Value NVARCHAR(255) NULL
+)
+CREATE TABLE LocationMst (
+    Name NVARCHAR(50) NOT NULL PRIMARY KEY,
+    DefaultLocation CHAR(1) NOT NULL DEFAULT 'N'
+)
+CREATE TABLE SecUser (
+    UserID NVARCHAR(50) NOT NULL PRIMARY KEY,
+    Status NVARCHAR(20) NOT NULL DEFAULT 'ACTIVE',
+    Locked CHAR(1) NOT NULL DEFAULT 'N',
+    XNetUserId INT NOT NULL DEFAULT 0,
+    PasswordEncrypted VARBINARY(MAX) NULL,
+    PWLastChanged DATETIME NOT NULL,
+    BinPath NVARCHAR(50) NOT NULL DEFAULT '*DEFAULT',
+    Location NVARCHAR(50) NULL
+)
+CREATE TABLE SecPrevPass (
+    ID INT IDENTITY(1,1) PRIMARY KEY,
+    UserID NVARCHAR(50) NOT NULL,
+    DateTime DATETIME NOT NULL,
+    PasswordEncrypted VARBINARY(MAX) NULL
+)
+CREATE TABLE AuditType (
+    Type NVARCHAR(50) NOT NULL PRIMARY KEY,
+    Active CHAR(1) NOT NULL DEFAULT 'Y'
+)
+CREATE TABLE AuditTypeKey (
+    Type NVARCHAR(50) NOT NULL,
+    KeyName NVARCHAR(50) NOT NULL,
+    PRIMARY KEY (Type, KeyName)
+)
+CREATE TABLE AuditLog (
+    ID INT IDENTITY(1,1) PRIMARY KEY,
+    Type NVARCHAR(50) NOT NULL,
+    DateTime DATETIME NOT NULL,
+    UserID NVARCHAR(50) NULL,
+    Action NVARCHAR(50) NULL,
+    Before NVARCHAR(MAX) NULL,
+    After NVARCHAR(MAX) NULL,
+    Reason NVARCHAR(MAX) NULL
+)
+CREATE TABLE AuditLogKey (
+    LogID INT NOT NULL,
+    KeyName NVARCHAR(50) NOT NULL,
+    KeyValue NVARCHAR(255) NULL
+)
+CREATE TABLE Programs (
+    Environment NVARCHAR(50) NOT NULL,
+    ProgramName NVARCHAR(100) NOT NULL,
+    DateTime DATETIME NOT NULL,
+    Status NVARCHAR(20) NOT NULL,
+    Program VARBINARY(MAX) NULL,
+    PRIMARY KEY (Environment, ProgramName)
+)

@@ -1,0 +1,12 @@
+-- Sample data for the README's start commands. User ADMIN's password is Mellafen1! (encrypted by clsEncryption).
+INSERT INTO Config (Type, Value) VALUES ('SECURITYPASSLOCKOUT', '3')
+INSERT INTO Config (Type, Value) VALUES ('SECURITYPASSEXPIRE', '90')
+INSERT INTO Config (Type, Value) VALUES ('SECURITYPASSSTRENGTH', '2')
+INSERT INTO Config (Type, Value) VALUES ('SECURITYPASSPREVCHECK', '3')
+INSERT INTO LocationMst (Name, DefaultLocation) VALUES ('MAIN', 'Y')
+INSERT INTO LocationMst (Name, DefaultLocation) VALUES ('NORTH', 'N')
+INSERT INTO SecUser (UserID, Status, Locked, XNetUserId, PasswordEncrypted, PWLastChanged, BinPath, Location)
+VALUES ('ADMIN', 'ACTIVE', 'N', 0, 0xAE276AA9698A17AC82956719AA1D3ECF, GETDATE(), '*DEFAULT', 'NORTH')
+INSERT INTO SecPrevPass (UserID, DateTime, PasswordEncrypted) VALUES ('ADMIN', GETDATE(), 0x1E680BFBBA57DB8B1901B3E1B0B198B1)
+INSERT INTO AuditType (Type, Active) VALUES ('LOGIN', 'Y')
+INSERT INTO AuditTypeKey (Type, KeyName) VALUES ('LOGIN', 'UserID')
