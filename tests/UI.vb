@@ -32,6 +32,10 @@ Public Module UI
                 Dim tmpHandler = OnDialog
                 OnDialog = Nothing
                 tmpHandler(tmpForm)
+            ElseIf tmpForm.Modal Then 'a dialog that the test did not expect is noted and cancelled
+                Messages.Add(tmpForm.Name)
+                tmpForm.DialogResult = DialogResult.Cancel
+                tmpForm.Close()
             End If
         Next
     End Sub

@@ -14,6 +14,12 @@ Public Class Column
     Public Name As String
     Public Kind As Kinds = Kinds.NVarChar
     Public InTable, Key, Identity As Boolean
+    Public Size As Integer = 4000 'characters of an nvarchar; 0 for nvarchar(max)
+
+    Public Shared Function DeclaredSize(decl As String) As Integer
+        Dim m = Text.RegularExpressions.Regex.Match(decl, "\((\d+)\)")
+        Return If(m.Success, Math.Min(CInt(m.Groups(1).Value), 4000), 0)
+    End Function
 
     Public Shared Function FromDeclared(decl As String) As Kinds
         Dim d = decl.ToUpperInvariant()
@@ -45,7 +51,7 @@ Public Class Column
             Case Kinds.Float : w.Byte1(&H6D) : w.Byte1(8)
             Case Kinds.DateTime : w.Byte1(&H6F) : w.Byte1(8)
             Case Kinds.VarBinary : w.Byte1(&HA5) : w.Int16(&HFFFF)
-            Case Else : w.Byte1(&HE7) : w.Int16(&HFFFF) : w.Bytes(Session.Collation)
+            Case Else : w.Byte1(&HE7) : w.Int16(If(Size = 0, &HFFFF, Size * 2)) : w.Bytes(Session.Collation)
         End Select
         w.BVarChar(Name)
     End Sub
@@ -66,7 +72,11 @@ Public Class Column
                 Dim days = (d.Date - New Date(1900, 1, 1)).Days
                 w.Byte1(8) : w.Int32(days) : w.Int32(CInt(Math.Round(d.TimeOfDay.TotalMilliseconds * 0.3)))
             Case Kinds.VarBinary : w.Plp(If(isNull, Nothing, If(TypeOf v Is Byte(), CType(v, Byte()), Encoding.UTF8.GetBytes(CStr(v)))))
-            Case Else : w.Plp(If(isNull, Nothing, Encoding.Unicode.GetBytes(Convert.ToString(v, Globalization.CultureInfo.InvariantCulture))))
+            Case Else
+                Dim b = If(isNull, Nothing, Encoding.Unicode.GetBytes(Convert.ToString(v, Globalization.CultureInfo.InvariantCulture)))
+                If Size = 0 Then w.Plp(b) : Return
+                If b Is Nothing Then w.Int16(&HFFFF) : Return
+                w.Int16(b.Length) : w.Bytes(b)
         End Select
     End Sub
 End Class

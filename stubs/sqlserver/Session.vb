@@ -225,7 +225,7 @@ Public Class Session
             Dim c As New Column With {.Name = rd.GetName(k)}
             Dim ti As String() = Nothing
             If info.TryGetValue(c.Name.ToUpperInvariant(), ti) Then
-                c.Kind = Column.FromDeclared(ti(0)) : c.InTable = True : c.Key = ti(1) <> "0"
+                c.Kind = Column.FromDeclared(ti(0)) : c.Size = Column.DeclaredSize(ti(0)) : c.InTable = True : c.Key = ti(1) <> "0"
                 c.Identity = c.Key AndAlso ti(0).ToUpperInvariant() = "INTEGER"
             Else
                 Dim decl = ""
@@ -234,6 +234,7 @@ Public Class Session
                 Catch ex As Exception
                 End Try
                 c.Kind = If(decl <> "", Column.FromDeclared(decl), Column.FromValue(rows.Select(Function(r) r(k)).FirstOrDefault(Function(v) v IsNot Nothing AndAlso Not IsDBNull(v))))
+                If rows.Any(Function(r) TypeOf r(k) Is String AndAlso CStr(r(k)).Length > 4000) Then c.Size = 0
             End If
             cols.Add(c)
         Next

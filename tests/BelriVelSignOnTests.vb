@@ -1,0 +1,110 @@
+Imports Xunit
+Imports BelriVel
+
+''' <summary>
+''' The Navigator sign-on as BelriVel.exe runs it: frmMain2 from its INI to the Navigator. The runner's one
+''' argument (Mellafen.Tests.dll) is taken as a connection name, whose section holds the stand-in's CNN.
+''' </summary>
+Public Class BelriVelSignOnTests
+    Private BinPath As String = IO.Path.Combine(IO.Path.GetTempPath(), "mellafen-tests-bin") & "/"
+
+    'Writes mellafen.ini beside the program and opens frmMain2 until its sign-on page shows.
+    Private Function OpenSignOn(Optional pExtra As String = "") As frmMain2
+        UI.Reset()
+        Db.Exec("UPDATE Programs SET DateTime = @p0 WHERE ProgramName = 'BelriVel.exe'", IO.File.GetLastWriteTime(Application.ExecutablePath))
+        IO.File.WriteAllText(IO.Path.Combine(Application.StartupPath, "mellafen.ini"),
+            "[MELLAFEN]" & vbCrLf & "CNN=server=nowhere;database=none;" & vbCrLf & "LOCALBIN=" & BinPath & vbCrLf & pExtra & vbCrLf &
+            "[Mellafen.Tests.dll]" & vbCrLf & "CNN=" & Db.CNN & vbCrLf & "GETLATEST=YES")
+        Dim tmpForm As New frmMain2
+        tmpForm.Show()
+        Assert.True(UI.PumpUntil(Function() tmpForm.IsDisposed OrElse tmpForm.TabControl1.SelectedIndex = tmpForm.TabControl1.TabPages.IndexOf(tmpForm.tabSignOn)) AndAlso Not tmpForm.IsDisposed, String.Join(" | ", UI.Messages))
+        Return tmpForm
+    End Function
+
+    Private Function SignIn(pForm As frmMain2, pUser As String, pPassword As String) As String
+        pForm.txtUserID.Text = pUser
+        pForm.txtPassword.Text = pPassword
+        pForm.cmdSignIn_Click(Nothing, Nothing)
+        Return pForm.lblStatus.Text
+    End Function
+
+    <Fact>
+    Public Sub SignInFetchesAndStartsTheNavigator()
+        Db.AddUser("NAVUSER", "Good1!pass")
+        IO.File.Delete(BinPath & "SMXNAV.DLL")
+        Using tmpForm = OpenSignOn()
+            Assert.Equal("MAIN", tmpForm.cmbLocation.Text)
+            Assert.Equal("", SignIn(tmpForm, "navuser", "Good1!pass"))
+            Dim tmpNav = Application.OpenForms.Cast(Of Form).Single(Function(f) f.Name = "SMXNAV")
+            Assert.Equal("Navigator signed on: NAVUSER at MAIN", tmpNav.Controls(0).Text)
+            tmpNav.Dispose()
+            Assert.True(IO.File.Exists(BinPath & "SMXNAV.DLL"))
+            Assert.Equal("TRUE", cINI.Find("MELLAFEN", "LASTSTARTUPSUCESSFUL", "", False))
+            Assert.Equal("navuser", cINI.Find("MELLAFEN", "LASTUSER", "", False))
+            Assert.Equal(1L, CLng(Db.Exec("SELECT COUNT(*) FROM AuditLog WHERE Action = 'LOGIN' AND UserID = 'navuser'")))
+        End Using
+    End Sub
+
+    <Fact>
+    Public Sub RefusedSignInsSayWhyAndAreAudited()
+        Db.AddUser("LOCKEDUSER", "Good1!pass", pLocked:="Y")
+        Using tmpForm = OpenSignOn()
+            Assert.Equal("Invalid UserName", SignIn(tmpForm, "NOBODY", "x"))
+            Assert.Equal("User LOCKEDUSER is locked.", SignIn(tmpForm, "LOCKEDUSER", "Good1!pass"))
+            Assert.True(tmpForm.Visible)
+        End Using
+        Assert.Equal(1L, CLng(Db.Exec("SELECT COUNT(*) FROM AuditLog WHERE Action = 'LOGIN_FAILED' AND After LIKE '%Invalid UserName%'")))
+    End Sub
+
+    <Fact>
+    Public Sub WrongPasswordsLockTheUserAfterTheConfiguredTries()
+        Db.AddUser("TRIER", "Good1!pass")
+        Using tmpForm = OpenSignOn()
+            Assert.Equal("Invalid password for UserID.", SignIn(tmpForm, "TRIER", "bad"))
+            Assert.Equal("Invalid password for UserID.", SignIn(tmpForm, "TRIER", "bad"))
+            Assert.Equal("User TRIER has been locked.", SignIn(tmpForm, "TRIER", "bad"))
+        End Using
+        Assert.Equal("Y", Db.Exec("SELECT Locked FROM SecUser WHERE UserID = 'TRIER'"))
+    End Sub
+
+    <Fact>
+    Public Sub ExpiredPasswordMustBeChanged()
+        Db.AddUser("OLDUSER", "Good1!pass", 200)
+        Dim tmpShown As Form = Nothing
+        Using tmpForm = OpenSignOn()
+            UI.OnDialog = Sub(f)
+                              tmpShown = f
+                              f.Close()
+                          End Sub
+            SignIn(tmpForm, "OLDUSER", "Good1!pass")
+            Assert.IsType(Of frmPasswordChange)(tmpShown)
+            Assert.Equal("Password has expired and must be changed.", CType(tmpShown, frmPasswordChange).lblMsg.Text)
+            Assert.True(tmpForm.Visible)
+        End Using
+    End Sub
+
+    <Fact>
+    Public Sub GetLatestBringsANewerProgramAndLeavesTheSameOne()
+        Dim tmpDir = IO.Path.Combine(IO.Path.GetTempPath(), "mellafen-getlatest") & "/"
+        IO.Directory.CreateDirectory(tmpDir)
+        IO.File.Delete(tmpDir & "BelriVel.exe")
+        Dim tmpTime = New Date(2026, 3, 9, 10, 4, 0)
+        Db.Exec("DELETE FROM Programs WHERE Environment = 'TEST'")
+        Db.Exec("INSERT INTO Programs (Environment, ProgramName, DateTime, Status, Program) VALUES ('TEST', 'BelriVel.exe', @p0, 'ACTIVE', @p1)", tmpTime, New Byte() {1, 2, 3})
+        UI.Reset()
+        cCN = New clsCN(Db.CNN)
+        gEnvironment = "TEST"
+        MMStatus = New Label
+        Assert.True(MMGetLatest(tmpDir, "BelriVel.exe", "EXE"), String.Join(" | ", UI.Messages))
+        Assert.Equal(New Byte() {1, 2, 3}, IO.File.ReadAllBytes(tmpDir & "BelriVel.exe"))
+        Assert.Equal(tmpTime, IO.File.GetLastWriteTime(tmpDir & "BelriVel.exe"))
+        Assert.Equal(tmpDir & "BelriVel.exe", gBelriVelPath)
+        IO.File.WriteAllBytes(tmpDir & "BelriVel.exe", {9})
+        IO.File.SetLastWriteTime(tmpDir & "BelriVel.exe", tmpTime)
+        Assert.True(MMGetLatest(tmpDir, "BelriVel.exe", "EXE"))
+        Assert.Equal(New Byte() {9}, IO.File.ReadAllBytes(tmpDir & "BelriVel.exe"))
+        Assert.False(MMGetLatest(tmpDir, "SMXNAV", "DLL"))
+        Assert.Equal("BelriVel.modMain : Unable to find SMXNAV.DLL", UI.Messages.Single())
+        gEnvironment = "PRODUCTION"
+    End Sub
+End Class

@@ -1,0 +1,48 @@
+Imports System.Data.SqlClient
+
+''' <summary>
+''' Starts the SQL Server stand-in (stubs/sqlserver/start) once on port 14330 with a fresh database,
+''' and runs set-up SQL against it.
+''' </summary>
+Public Module Db
+    Public Const Port As Integer = 14330
+    Public ReadOnly Root As String = IO.Path.GetFullPath(IO.Path.Combine(Application.StartupPath, "..", ".."))
+    Public ReadOnly Property CNN As String
+        Get
+            EnsureStarted()
+            Return "server=127.0.0.1," & Port & ";database=SMXBASE;User ID=sa;Password=Mellafen#1;"
+        End Get
+    End Property
+    Private started As Boolean
+
+    Private Sub EnsureStarted()
+        If started Then Return
+        Dim p = Process.Start(New ProcessStartInfo("bash", """" & Root & "/stubs/sqlserver/start"" " & Port & " /tmp/mellafen-tests.db") With {.UseShellExecute = False, .RedirectStandardOutput = True})
+        Dim pid = p.StandardOutput.ReadLine()
+        p.WaitForExit()
+        If p.ExitCode <> 0 Then Throw New Exception("SQL Server stand-in did not start")
+        AddHandler AppDomain.CurrentDomain.ProcessExit, Sub() Process.GetProcessById(CInt(pid)).Kill()
+        started = True
+    End Sub
+
+    Public Function Exec(pSql As String, ParamArray pValues As Object()) As Object
+        Using cn As New SqlConnection(CNN), cmd As New SqlCommand(pSql, cn)
+            For k = 0 To pValues.Length - 1
+                cmd.Parameters.AddWithValue("@p" & k, pValues(k))
+            Next
+            cn.Open()
+            Return cmd.ExecuteScalar()
+        End Using
+    End Function
+
+    Public Function Encrypted(pPassword As String) As Byte()
+        Return New BelriVel.clsEncryption().Encrypt(pPassword, "")
+    End Function
+
+    ''' <summary>A new active user with that password, last changed pDaysAgo days ago.</summary>
+    Public Sub AddUser(pUser As String, pPassword As String, Optional pDaysAgo As Integer = 0, Optional pLocked As String = "N")
+        Exec("DELETE FROM SecUser WHERE UserID = @p0", pUser)
+        Exec("INSERT INTO SecUser (UserID, Status, Locked, XNetUserId, PasswordEncrypted, PWLastChanged, BinPath, Location) VALUES (@p0, 'ACTIVE', @p1, 0, @p2, @p3, '*DEFAULT', 'MAIN')",
+             pUser, pLocked, Encrypted(pPassword), Now.AddDays(-pDaysAgo))
+    End Sub
+End Module
