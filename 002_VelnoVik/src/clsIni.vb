@@ -21,7 +21,7 @@ Public Class clsIni
     Public Ini(3000) As stIniValue
     Public Encrypt As Boolean = True
     Public NoEncrypt As Boolean = False
-    Dim eKey As String = "ENCRYPTION_KEY_PLACEHOLDER"
+    Dim eKey As String = "PLACEHOLDER_KEY"
 
     Public Function LoadFile(pFileName As String, Optional Create As Boolean = False) As Boolean
         On Error GoTo L1

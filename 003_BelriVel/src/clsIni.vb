@@ -1,5 +1,5 @@
 Public Class clsIni
-    Private eKey As String = "ENCRYPTION_KEY_PLACEHOLDER"
+    Private eKey As String = "PLACEHOLDER_KEY"
 
     Public Structure stIniValue
         Dim Section As String

@@ -1,0 +1,111 @@
+Imports Xunit
+Imports VelnoVik
+
+''' <summary>The connections manager as VelnoVik.exe runs it, on the Mellafen.ini beside it.</summary>
+Public Class VelnoVikConnectionsTests
+    Private IniPath As String = IO.Path.Combine(Application.StartupPath, "Mellafen.ini")
+
+    Private Function Open(ParamArray pConnections As String()) As frmConnections
+        UI.Reset()
+        Dim tmpText = "[MELLAFEN]" & vbCrLf & "CNN=server=a;database=SMXBASE;User ID=u;Password=pw-" & pConnections(0) & vbCrLf & "[CNNS]" & vbCrLf
+        For Each tmpName In pConnections
+            tmpText &= "SERVER=" & tmpName & vbCrLf
+        Next
+        For Each tmpName In pConnections
+            tmpText &= "[" & tmpName & "]" & vbCrLf & "CNN=server=a;database=SMXBASE;User ID=u;Password=pw-" & tmpName & vbCrLf & "WAN=NEVER" & vbCrLf
+        Next
+        IO.File.WriteAllText(IniPath, tmpText)
+        'The passwords are encrypted as the launcher's (and the sign-on's) clsIni writes them.
+        Dim tmpIni As New BelriVel.clsIni
+        tmpIni.LoadFile(IniPath)
+        tmpIni.Encrypt = True
+        For Each tmpName In pConnections.Concat({"MELLAFEN"})
+            tmpIni.Change(tmpName, "CNN", tmpIni.Find(tmpName, "CNN"))
+        Next
+        tmpIni.Save("")
+        cINI = New clsIni
+        Dim tmpForm As New frmConnections
+        tmpForm.Show()
+        UI.Pump(0.3)
+        Return tmpForm
+    End Function
+
+    <Fact>
+    Public Sub ListsConnectionsWithTheCurrentOneSelectedAndReadsTheLaunchersPasswords()
+        Using tmpForm = Open("Dev", "Prod")
+            Assert.Equal({"Dev", "Prod"}, tmpForm.lvwCNN.Items.Cast(Of ListViewItem).Select(Function(i) i.Text))
+            Assert.Equal("Dev", tmpForm.lvwCNN.SelectedItems(0).Text)
+            Assert.Contains("$$", IO.File.ReadAllText(IniPath))
+            Dim tmpEdit As New frmConnectionEdit With {.gName = "Prod"}
+            tmpEdit.Show()
+            Assert.Equal("pw-Prod", tmpEdit.txtPassword.Text)
+            Assert.Equal("SMXBASE", tmpEdit.txtDatabase.Text)
+            tmpEdit.Close()
+        End Using
+    End Sub
+
+    <Fact>
+    Public Sub AddsAConnectionAndRefusesDuplicates()
+        Using tmpForm = Open("Dev")
+            Dim tmpEdit As New frmConnectionEdit
+            tmpEdit.Show()
+            tmpEdit.txtName.Text = "Test" : tmpEdit.txtServer.Text = "srv2" : tmpEdit.txtUserID.Text = "u2" : tmpEdit.txtPassword.Text = "p2"
+            tmpEdit.chkGetLatest.Checked = False
+            tmpEdit.cmdOK.PerformClick()
+            Assert.Equal({"Dev", "Test"}, tmpForm.lvwCNN.Items.Cast(Of ListViewItem).Select(Function(i) i.Text))
+            Dim tmpIni As New BelriVel.clsIni
+            tmpIni.LoadFile(IniPath)
+            Assert.Equal("server=srv2;database=SMXBASE;User ID=u2;Password=p2", tmpIni.Find("Test", "CNN"))
+            Assert.Equal("NO", tmpIni.Find("Test", "GETLATEST"))
+
+            tmpEdit = New frmConnectionEdit
+            tmpEdit.Show()
+            tmpEdit.txtName.Text = "Other" : tmpEdit.txtServer.Text = "srv2" : tmpEdit.txtUserID.Text = "u2" : tmpEdit.txtPassword.Text = "p2"
+            tmpEdit.cmdOK.PerformClick()
+            Assert.Equal("Item already exists with this connection", UI.Messages.Last())
+            tmpEdit.Close()
+        End Using
+    End Sub
+
+    <Fact>
+    Public Sub DeletesTheSelectedConnection()
+        Using tmpForm = Open("Dev", "Prod")
+            tmpForm.lvwCNN.SelectedItems.Clear()
+            tmpForm.cmdDelete.PerformClick()
+            Assert.Equal("No connection selected", UI.Messages.Last())
+            tmpForm.lvwCNN.Items(1).Selected = True
+            tmpForm.cmdDelete.PerformClick()
+            Assert.Equal({"Dev"}, tmpForm.lvwCNN.Items.Cast(Of ListViewItem).Select(Function(i) i.Text))
+            Assert.DoesNotContain("Prod", IO.File.ReadAllText(IniPath))
+        End Using
+    End Sub
+
+    <Fact>
+    Public Sub OkMakesTheSelectionCurrent()
+        Using tmpForm = Open("Dev", "Prod")
+            tmpForm.lvwCNN.SelectedItems.Clear()
+            tmpForm.lvwCNN.Items(1).Selected = True
+            tmpForm.chkAllow.Checked = True
+            tmpForm.chkStart.Checked = False
+            tmpForm.cmdOK.PerformClick()
+            Dim tmpIni As New BelriVel.clsIni
+            tmpIni.LoadFile(IniPath)
+            Assert.Equal("server=a;database=SMXBASE;User ID=u;Password=pw-Prod", tmpIni.Find("MELLAFEN", "CNN"))
+            Assert.Equal("NEVER", tmpIni.Find("MELLAFEN", "WAN"))
+            Assert.Equal("YES", tmpIni.Find("MELLAFEN", "MULTISESSION"))
+        End Using
+    End Sub
+
+    <Fact>
+    Public Sub DesktopShortcutForTheSelectedConnection()
+        Using tmpForm = Open("Dev")
+            Dim tmpLink = Environment.GetFolderPath(Environment.SpecialFolder.Desktop) & "/Dev.lnk"
+            IO.Directory.CreateDirectory(IO.Path.GetDirectoryName(tmpLink))
+            IO.File.Delete(tmpLink)
+            tmpForm.lvwCNN.Items(0).Selected = True
+            tmpForm.cmdShort.PerformClick()
+            Assert.Equal("Desktop shortcut created", UI.Messages.Last())
+            Assert.Contains("Arguments=Dev", IO.File.ReadAllText(tmpLink))
+        End Using
+    End Sub
+End Class
