@@ -53,7 +53,7 @@ Public Class BelriVelSignOnTests
             Assert.Equal("User LOCKEDUSER is locked.", SignIn(tmpForm, "LOCKEDUSER", "Good1!pass"))
             Assert.True(tmpForm.Visible)
         End Using
-        Assert.Equal(1L, CLng(Db.Exec("SELECT COUNT(*) FROM AuditLog WHERE Action = 'LOGIN_FAILED' AND After LIKE '%Invalid UserName%'")))
+        Assert.Equal(1L, CLng(Db.Exec("SELECT COUNT(*) FROM AuditLog WHERE Action = 'LOGIN_FAILED' AND UserID = 'NOBODY' AND After LIKE '%Invalid UserName%'")))
     End Sub
 
     <Fact>

@@ -25,6 +25,16 @@ Public Module Db
         started = True
     End Sub
 
+    ''' <summary>(Re)starts the XNet stand-in (stubs/xnet/start) with a data file of the tests' folder.</summary>
+    Public Sub StartXNet(Optional pData As String = "xnet-test.json")
+        EnsureStarted()
+        Dim p = Process.Start(New ProcessStartInfo("bash", """" & Root & "/stubs/xnet/start"" """ & Root & "/tests/" & pData & """") With {.UseShellExecute = False, .RedirectStandardOutput = True})
+        Dim pid = p.StandardOutput.ReadLine()
+        p.WaitForExit()
+        If p.ExitCode <> 0 Then Throw New Exception("XNet stand-in did not start")
+        AddHandler AppDomain.CurrentDomain.ProcessExit, Sub() Process.Start("pkill", "-f XNetStub.exe").WaitForExit()
+    End Sub
+
     Public Function Exec(pSql As String, ParamArray pValues As Object()) As Object
         Using cn As New SqlConnection(CNN), cmd As New SqlCommand(pSql, cn)
             For k = 0 To pValues.Length - 1

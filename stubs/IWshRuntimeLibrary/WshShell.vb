@@ -1,7 +1,10 @@
 ' Stand-in for the Windows Script Host (IWshRuntimeLibrary / "WScript.Shell"), which cannot be had
 ' off Windows. Only the members the programs call: CreateShortcut and the shortcut's properties.
 ' Save writes a plain text file at the shortcut's path naming its target, arguments and folder.
+' Each program compiles this file in, as it would embed the interop types.
 Imports System.Runtime.InteropServices
+
+Namespace Global.IWshRuntimeLibrary
 
 <ProgId("WScript.Shell")>
 Public Class WshShell
@@ -29,3 +32,4 @@ Public Class WshShortcut
             "IconLocation=" & IconLocation, "WindowStyle=" & WindowStyle})
     End Sub
 End Class
+End Namespace
