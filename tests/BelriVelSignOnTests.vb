@@ -6,10 +6,10 @@ Imports BelriVel
 ''' argument (Mellafen.Tests.dll) is taken as a connection name, whose section holds the stand-in's CNN.
 ''' </summary>
 Public Class BelriVelSignOnTests
-    Private BinPath As String = IO.Path.Combine(IO.Path.GetTempPath(), "mellafen-tests-bin") & "/"
+    Friend Shared BinPath As String = IO.Path.Combine(IO.Path.GetTempPath(), "mellafen-tests-bin") & "/"
 
     'Writes mellafen.ini beside the program and opens frmMain2 until its sign-on page shows.
-    Private Function OpenSignOn(Optional pExtra As String = "") As frmMain2
+    Friend Shared Function OpenSignOn(Optional pExtra As String = "") As frmMain2
         UI.Reset()
         Db.Exec("UPDATE Programs SET DateTime = @p0 WHERE ProgramName = 'BelriVel.exe'", IO.File.GetLastWriteTime(Application.ExecutablePath))
         IO.File.WriteAllText(IO.Path.Combine(Application.StartupPath, "mellafen.ini"),
@@ -21,11 +21,20 @@ Public Class BelriVelSignOnTests
         Return tmpForm
     End Function
 
-    Private Function SignIn(pForm As frmMain2, pUser As String, pPassword As String) As String
+    Friend Shared Function SignIn(pForm As frmMain2, pUser As String, pPassword As String) As String
         pForm.txtUserID.Text = pUser
         pForm.txtPassword.Text = pPassword
         pForm.cmdSignIn_Click(Nothing, Nothing)
         Return pForm.lblStatus.Text
+    End Function
+
+    'The text of the Navigator window that a sign-in opened; the window is then closed without ending the tests.
+    Friend Shared Function NavigatorShown() As String
+        Dim tmpNav = Application.OpenForms.Cast(Of Form).SingleOrDefault(Function(f) f.Name = "SMXNAV")
+        If tmpNav Is Nothing Then Return Nothing
+        Dim tmpText = tmpNav.Controls(0).Text
+        tmpNav.Dispose()
+        Return tmpText
     End Function
 
     <Fact>
@@ -35,9 +44,7 @@ Public Class BelriVelSignOnTests
         Using tmpForm = OpenSignOn()
             Assert.Equal("MAIN", tmpForm.cmbLocation.Text)
             Assert.Equal("", SignIn(tmpForm, "navuser", "Good1!pass"))
-            Dim tmpNav = Application.OpenForms.Cast(Of Form).Single(Function(f) f.Name = "SMXNAV")
-            Assert.Equal("Navigator signed on: NAVUSER at MAIN", tmpNav.Controls(0).Text)
-            tmpNav.Dispose()
+            Assert.Equal("Navigator signed on: NAVUSER at MAIN", NavigatorShown())
             Assert.True(IO.File.Exists(BinPath & "SMXNAV.DLL"))
             Assert.Equal("TRUE", cINI.Find("MELLAFEN", "LASTSTARTUPSUCESSFUL", "", False))
             Assert.Equal("navuser", cINI.Find("MELLAFEN", "LASTUSER", "", False))

@@ -14,6 +14,7 @@ Public Module Db
         End Get
     End Property
     Private started As Boolean
+    Private SqlPid As Integer
 
     Private Sub EnsureStarted()
         If started Then Return
@@ -21,7 +22,8 @@ Public Module Db
         Dim pid = p.StandardOutput.ReadLine()
         p.WaitForExit()
         If p.ExitCode <> 0 Then Throw New Exception("SQL Server stand-in did not start")
-        AddHandler AppDomain.CurrentDomain.ProcessExit, Sub() Process.GetProcessById(CInt(pid)).Kill()
+        SqlPid = CInt(pid)
+        AddHandler AppDomain.CurrentDomain.ProcessExit, Sub() Process.GetProcessById(SqlPid).Kill()
         started = True
     End Sub
 
@@ -34,6 +36,20 @@ Public Module Db
         If p.ExitCode <> 0 Then Throw New Exception("XNet stand-in did not start")
         AddHandler AppDomain.CurrentDomain.ProcessExit, Sub() Process.Start("pkill", "-f XNetStub.exe").WaitForExit()
     End Sub
+
+    ''' <summary>Stops the SQL stand-in now and starts it again on the same database pSeconds later.</summary>
+    Public Sub RestartSql(pSeconds As Integer)
+        Process.GetProcessById(SqlPid).Kill()
+        Dim t As New Threading.Thread(Sub()
+                                          Threading.Thread.Sleep(pSeconds * 1000)
+                                          SqlPid = Process.Start("mono", """" & Root & "/build/SqlServerStub/SqlServerStub.exe"" --port " & Port & " --db /tmp/mellafen-tests.db --login sa --password Mellafen#1").Id
+                                      End Sub)
+        t.Start()
+    End Sub
+
+    Public Function Decrypted(pUser As String) As String
+        Return New BelriVel.clsEncryption().Decrypt(Exec("SELECT PasswordEncrypted FROM SecUser WHERE UserID = @p0", pUser), "")
+    End Function
 
     Public Function Exec(pSql As String, ParamArray pValues As Object()) As Object
         Using cn As New SqlConnection(CNN), cmd As New SqlCommand(pSql, cn)

@@ -9,6 +9,7 @@ Public Module UI
     Public Answer As DialogResult = DialogResult.Cancel
     Public OnDialog As Action(Of Form)
     Private WithEvents Watcher As Timer
+    Private Busy As Boolean 'an OnDialog handler is running: its dialog stays open
 
     Public Sub Reset()
         Messages.Clear()
@@ -20,24 +21,31 @@ Public Module UI
         End If
     End Sub
 
+    'Only the topmost window is answered: a message box is closed, a dialog goes to OnDialog or is cancelled.
     Private Sub Watcher_Tick(sender As Object, e As EventArgs) Handles Watcher.Tick
-        For Each tmpForm As Form In Application.OpenForms.Cast(Of Form).ToList()
-            If Not tmpForm.Visible Then Continue For
-            If tmpForm.GetType().Name = "MessageBoxForm" Then
-                Dim tmpText = tmpForm.GetType().GetField("msgbox_text", BindingFlags.NonPublic Or BindingFlags.Instance).GetValue(tmpForm)
-                Messages.Add(tmpText)
-                tmpForm.DialogResult = Answer
-                tmpForm.Close()
-            ElseIf tmpForm.Modal AndAlso OnDialog IsNot Nothing Then
-                Dim tmpHandler = OnDialog
-                OnDialog = Nothing
-                tmpHandler(tmpForm)
-            ElseIf tmpForm.Modal Then 'a dialog that the test did not expect is noted and cancelled
-                Messages.Add(tmpForm.Name)
-                tmpForm.DialogResult = DialogResult.Cancel
-                tmpForm.Close()
-            End If
-        Next
+        Dim tmpForm As Form = Application.OpenForms.Cast(Of Form).LastOrDefault(Function(f) f.Visible)
+        If tmpForm Is Nothing Then Return
+        If tmpForm.GetType().Name = "MessageBoxForm" Then
+            Dim tmpText = tmpForm.GetType().GetField("msgbox_text", BindingFlags.NonPublic Or BindingFlags.Instance).GetValue(tmpForm)
+            Messages.Add(tmpText)
+            tmpForm.DialogResult = Answer
+            tmpForm.Close()
+        ElseIf tmpForm.Modal AndAlso OnDialog IsNot Nothing Then
+            Dim tmpHandler = OnDialog
+            OnDialog = Nothing
+            Busy = True
+            tmpForm.BeginInvoke(Sub() 'after this tick, so that its own message boxes are answered too
+                                    Try
+                                        tmpHandler(tmpForm)
+                                    Finally
+                                        Busy = False
+                                    End Try
+                                End Sub)
+        ElseIf tmpForm.Modal AndAlso Not Busy Then 'a dialog that the test did not expect is noted and cancelled
+            Messages.Add(tmpForm.Name)
+            tmpForm.DialogResult = DialogResult.Cancel
+            tmpForm.Close()
+        End If
     End Sub
 
     ''' <summary>Pumps the message loop until pDone is true; False when pSeconds pass first.</summary>

@@ -1,0 +1,62 @@
+Imports Xunit
+Imports BelriVel
+
+''' <summary>frmDiagnostic from the sign-on's wrench, and the connection-lost panel (clsRetry).</summary>
+Public Class BelriVelDiagnosticTests
+    <Fact>
+    Public Sub DiagnosticsTestTheServerAndOfferRecovery()
+        Dim tmpLog As String() = Nothing
+        Dim tmpRecovery As New List(Of String)
+        Dim tmpLink = Environment.GetFolderPath(Environment.SpecialFolder.Desktop) & "/Mellafen Clinical Navigator.lnk"
+        IO.Directory.CreateDirectory(IO.Path.GetDirectoryName(tmpLink))
+        IO.File.Delete(tmpLink)
+        gLocalFilePath = IO.Path.Combine(Application.StartupPath, "VelnoVik.exe") 'as a fresh start has it
+        Using tmpForm = BelriVelSignOnTests.OpenSignOn()
+            UI.OnDialog = Sub(d)
+                              Dim tmpDiag = CType(d, frmDiagnostic)
+                              tmpDiag.cmdRunAll.PerformClick()
+                              tmpLog = tmpDiag.lvLog.Items.Cast(Of ListViewItem).Select(Function(i) i.Text & "=" & i.SubItems(1).Text).ToArray()
+                              For Each tmpButton In {tmpDiag.cmdRecoveryEthernet, tmpDiag.cmdRecoveryTCP, tmpDiag.cmdRecoverySQL}
+                                  UI.OnDialog = Sub(r)
+                                                    tmpRecovery.Add(r.GetType().Name)
+                                                    r.Close()
+                                                End Sub
+                                  tmpButton.PerformClick()
+                              Next
+                              tmpDiag.cmdCreateShortcut.PerformClick()
+                              tmpDiag.cmdEndAll.PerformClick()
+                              Assert.Equal("End process completed.", tmpDiag.lblStatus.Text)
+                              tmpDiag.cmdConnections.PerformClick()
+                          End Sub
+            GetType(frmMain2).GetMethod("cmdConfig_Click", Reflection.BindingFlags.NonPublic Or Reflection.BindingFlags.Instance).Invoke(tmpForm, {Nothing, Nothing})
+        End Using
+        Assert.Equal(3, tmpLog.Length)
+        Assert.Matches("^Check Ethernet=(Passed|Failed)$", tmpLog(0))
+        Assert.Equal("Check server port 127.0.0.1," & Db.Port & "=Passed", tmpLog(1))
+        Assert.Equal("Check SQL Connectivity 127.0.0.1," & Db.Port & "=Passed", tmpLog(2))
+        Assert.Equal({"frmRecoveryEthernet", "frmRecoveryTCP", "frmRecoverySQL"}, tmpRecovery)
+        Assert.Equal("Shortcut created.", UI.Messages.Last())
+        Assert.Contains("TargetPath=" & Application.StartupPath & "/BelriVel.exe", IO.File.ReadAllText(tmpLink))
+        Assert.True(UI.PumpUntil(Function() Process.Start("pkill", "-f Mellafen.Tests.VelnoVik.exe").WaitForExit(5000) AndAlso True, 1))
+    End Sub
+
+    <Fact>
+    Public Sub ConnectionLostPanelWaitsForTheServerAndTheQueryGoesOn()
+        Using tmpForm = BelriVelSignOnTests.OpenSignOn()
+            Dim tmpPanel As PictureBox = Nothing
+            Db.RestartSql(4)
+            tmpForm.txtUserID.Text = "ADMIN"
+            Dim tmpLeave = GetType(frmMain2).GetMethod("txtUserID_Leave", Reflection.BindingFlags.NonPublic Or Reflection.BindingFlags.Instance)
+            Dim tmpWatch As New Timer With {.Interval = 100}
+            AddHandler tmpWatch.Tick, Sub()
+                                          If tmpPanel Is Nothing Then tmpPanel = tmpForm.Controls.OfType(Of PictureBox).FirstOrDefault(Function(p) p.Visible AndAlso p.BackColor = Color.Yellow)
+                                      End Sub
+            tmpWatch.Start()
+            tmpLeave.Invoke(tmpForm, {Nothing, Nothing})
+            tmpWatch.Stop()
+            Assert.NotNull(tmpPanel)
+            Assert.False(tmpPanel.Visible)
+            Assert.Equal("NORTH", tmpForm.cmbLocation.ComboBox1.Text)
+        End Using
+    End Sub
+End Class
