@@ -57,6 +57,7 @@ Public Class BelriVelDiagnosticTests
             Assert.NotNull(tmpPanel)
             Assert.False(tmpPanel.Visible)
             Assert.Equal("NORTH", tmpForm.cmbLocation.ComboBox1.Text)
+            SqlClient.SqlConnection.ClearAllPools() 'the connections of the stopped server are gone
         End Using
     End Sub
 End Class

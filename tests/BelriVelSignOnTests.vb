@@ -43,12 +43,13 @@ Public Class BelriVelSignOnTests
         IO.File.Delete(BinPath & "SMXNAV.DLL")
         Using tmpForm = OpenSignOn()
             Assert.Equal("MAIN", tmpForm.cmbLocation.Text)
-            Assert.Equal("", SignIn(tmpForm, "navuser", "Good1!pass"))
+            Assert.True(SignIn(tmpForm, "navuser", "Good1!pass") = "", String.Join(" | ", UI.Messages))
             Assert.Equal("Navigator signed on: NAVUSER at MAIN", NavigatorShown())
             Assert.True(IO.File.Exists(BinPath & "SMXNAV.DLL"))
             Assert.Equal("TRUE", cINI.Find("MELLAFEN", "LASTSTARTUPSUCESSFUL", "", False))
             Assert.Equal("navuser", cINI.Find("MELLAFEN", "LASTUSER", "", False))
-            Assert.Equal(1L, CLng(Db.Exec("SELECT COUNT(*) FROM AuditLog WHERE Action = 'LOGIN' AND UserID = 'navuser'")))
+            Dim tmpLogID = Db.Exec("SELECT ID FROM AuditLog WHERE Action = 'LOGIN' AND UserID = 'navuser'")
+            Assert.Equal("navuser", Db.Exec("SELECT KeyValue FROM AuditLogKey WHERE LogID = @p0 AND KeyName = 'UserID'", tmpLogID))
         End Using
     End Sub
 
@@ -113,5 +114,58 @@ Public Class BelriVelSignOnTests
         Assert.False(MMGetLatest(tmpDir, "SMXNAV", "DLL"))
         Assert.Equal("BelriVel.modMain : Unable to find SMXNAV.DLL", UI.Messages.Single())
         gEnvironment = "PRODUCTION"
+    End Sub
+
+    <Fact>
+    Public Sub StartWaitsAfterAFailedStartAndNeedsItsIni()
+        Using tmpForm = OpenSignOn("LASTSTARTUPSUCESSFUL=FALSE")
+            Assert.Equal("Waiting 1 secs since last attempt was not successful", tmpForm.lblWait.Text)
+        End Using
+        For Each tmpIni In IO.Directory.GetFiles(Application.StartupPath, "*.ini").Where(Function(f) IO.Path.GetFileName(f).ToLower() = "mellafen.ini")
+            IO.File.Delete(tmpIni)
+        Next
+        UI.Reset()
+        Using tmpForm = New frmMain2
+            tmpForm.Show()
+            Assert.True(UI.PumpUntil(Function() UI.Messages.Count > 0, 30))
+            Assert.Equal("Unable to load Mellafen.ini", UI.Messages(0))
+            UI.Pump(0.5) 'the program's Application.Exit ends here, not in the next test
+        End Using
+    End Sub
+
+    <Fact>
+    Public Sub WrongDatabasePasswordShowsTheConnectionError()
+        UI.Reset()
+        cErrCtl.gMode = "" 'as INI_Build sets it
+        Dim tmpCN As New clsCN(Db.CNN.Replace("Password=Mellafen#1", "Password=wrong"))
+        Assert.Contains("clsCN\New\Error CNN-", UI.Messages(0))
+        Assert.Contains("Login failed for user 'sa'.", UI.Messages(0))
+        Assert.Equal(ConnectionState.Closed, tmpCN.gCNN.State)
+    End Sub
+
+    <Fact>
+    Public Sub NewerBelriVelInProgramsReplacesTheProgramWhichRestartsAndSignsIn()
+        Db.AddUser("UPDATER", "Good1!pass")
+        Dim tmpDir = IO.Path.Combine(IO.Path.GetTempPath(), "mellafen-update")
+        If IO.Directory.Exists(tmpDir) Then IO.Directory.Delete(tmpDir, True)
+        IO.Directory.CreateDirectory(tmpDir)
+        Dim tmpExe = IO.Path.Combine(tmpDir, "BelriVel.exe")
+        IO.File.Copy(Db.Root & "/build/BelriVel/BelriVel.exe", tmpExe)
+        IO.File.SetLastWriteTime(tmpExe, New Date(2020, 1, 1))
+        Dim tmpRowTime = New Date(2026, 6, 1, 8, 30, 0)
+        Db.Exec("UPDATE Programs SET DateTime = @p0 WHERE ProgramName = 'BelriVel.exe'", tmpRowTime)
+        IO.File.WriteAllText(IO.Path.Combine(tmpDir, "mellafen.ini"), "[MELLAFEN]" & vbCrLf & "CNN=" & Db.CNN & vbCrLf & "LOCALBIN=" & BinPath)
+        Process.Start(New ProcessStartInfo("mono", """" & tmpExe & """ -u=UPDATER -p=Good1!pass") With {.UseShellExecute = False})
+        Try
+            Dim tmpEnd = Now.AddSeconds(60) 'the programs run in their own processes
+            Do Until CLng(Db.Exec("SELECT COUNT(*) FROM AuditLog WHERE Action = 'LOGIN' AND UserID = 'UPDATER'")) > 0 OrElse Now > tmpEnd
+                Threading.Thread.Sleep(500)
+            Loop
+            Assert.True(Now <= tmpEnd, "no sign-in after the update")
+            Assert.Equal(tmpRowTime, IO.File.GetLastWriteTime(tmpExe))
+            Assert.True(IO.File.Exists(tmpExe & ".old"))
+        Finally
+            Process.Start("pkill", "-f mellafen-update.BelriVel.exe").WaitForExit()
+        End Try
     End Sub
 End Class

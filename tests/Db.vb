@@ -40,9 +40,11 @@ Public Module Db
     ''' <summary>Stops the SQL stand-in now and starts it again on the same database pSeconds later.</summary>
     Public Sub RestartSql(pSeconds As Integer)
         Process.GetProcessById(SqlPid).Kill()
+        SqlConnection.ClearAllPools()
         Dim t As New Threading.Thread(Sub()
                                           Threading.Thread.Sleep(pSeconds * 1000)
                                           SqlPid = Process.Start("mono", """" & Root & "/build/SqlServerStub/SqlServerStub.exe"" --port " & Port & " --db /tmp/mellafen-tests.db --login sa --password Mellafen#1").Id
+                                          SqlConnection.ClearAllPools()
                                       End Sub)
         t.Start()
     End Sub

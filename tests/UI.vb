@@ -8,16 +8,26 @@ Public Module UI
     Public Messages As New List(Of String)
     Public Answer As DialogResult = DialogResult.Cancel
     Public OnDialog As Action(Of Form)
+    'Windows that wait for an answer without being modal (the connections manager's error dialogs).
+    Private ReadOnly Waiting As String() = {"frmBTErr", "frmNetworkError"}
     Private WithEvents Watcher As Timer
     Private Busy As Boolean 'an OnDialog handler is running: its dialog stays open
 
     Public Sub Reset()
+        For k = 1 To 20 'what the last test's windows left in the queue is done with before this test starts
+            Try
+                Application.DoEvents()
+            Catch ex As ObjectDisposedException
+            End Try
+        Next
         Messages.Clear()
         Answer = DialogResult.Cancel
         OnDialog = Nothing
         If Watcher Is Nothing Then
             Watcher = New Timer With {.Interval = 50}
             Watcher.Start()
+            'an error in an event handler is noted as the program's window would show it, not thrown into the next test
+            AddHandler Application.ThreadException, Sub(s, e) Messages.Add("Exception: " & e.Exception.Message)
         End If
     End Sub
 
@@ -30,7 +40,7 @@ Public Module UI
             Messages.Add(tmpText)
             tmpForm.DialogResult = Answer
             tmpForm.Close()
-        ElseIf tmpForm.Modal AndAlso OnDialog IsNot Nothing Then
+        ElseIf (tmpForm.Modal OrElse Waiting.Contains(tmpForm.Name)) AndAlso OnDialog IsNot Nothing Then
             Dim tmpHandler = OnDialog
             OnDialog = Nothing
             Busy = True

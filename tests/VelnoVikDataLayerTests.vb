@@ -30,4 +30,59 @@ Public Class VelnoVikDataLayerTests
         Assert.Equal(CLng(Db.Exec("SELECT MAX(ID) FROM AuditLog")), tmpLogDS.Identity())
         Assert.Empty(UI.Messages)
     End Sub
+
+    <Fact>
+    Public Sub ConnectionOpensQueriesWithQuotesFixed()
+        UI.Reset()
+        Dim tmpCNN As New clsCNN(Db.CNN)
+        tmpCNN.Execute("DELETE FROM LocationMst WHERE Name = 'O''Brien'")
+        tmpCNN.Execute("INSERT INTO LocationMst (Name, DefaultLocation) VALUES ('O''Brien', 'N')")
+        Assert.Equal(1, tmpCNN.Open("SELECT * FROM LocationMst WHERE Name = 'O'Brien' AND DefaultLocation = 'N'").Tables(0).Rows.Count)
+        Dim tmpSchema = tmpCNN.OpenSchema("SELECT * FROM LocationMst")
+        Assert.Equal(0, tmpSchema.Tables(0).Rows.Count)
+        Assert.Equal({"Name", "DefaultLocation"}, tmpSchema.Tables(0).Columns.Cast(Of DataColumn).Select(Function(c) c.ColumnName))
+        Assert.Equal("SMXBASE", New clsCN(Db.CNN).Database)
+        Assert.Empty(UI.Messages)
+    End Sub
+
+    <Fact>
+    Public Sub DSAddsGetsAndUpdatesRows()
+        UI.Reset()
+        cFrmBTErr = New frmBTErr
+        Db.Exec("DROP TABLE IF EXISTS PatientHistory")
+        Db.Exec("CREATE TABLE PatientHistory (ID INT IDENTITY(1,1) PRIMARY KEY, Acct NVARCHAR(20) NOT NULL, Note NVARCHAR(100) NULL)")
+        Dim tmpDS As New clsDS("PatientHistory|NOCACHE", Db.CNN)
+        Dim tmpRow = tmpDS.Row_New()
+        tmpRow("Acct") = "A1" : tmpRow("Note") = "first"
+        tmpDS.Row_Add(tmpRow)
+        Assert.Equal(CLng(Db.Exec("SELECT MAX(ID) FROM PatientHistory")), tmpDS.Identity())
+        Assert.True(tmpDS.Row_Exists("SELECT * FROM PatientHistory WHERE Acct = 'A1'"))
+        Assert.False(tmpDS.Row_Exists("SELECT * FROM PatientHistory WHERE Acct = 'ZZ'"))
+
+        Dim tmpAdd As Boolean
+        tmpRow = tmpDS.Row_GetOrCreate("SELECT * FROM PatientHistory WHERE Acct = 'A2'", tmpAdd)
+        Assert.True(tmpAdd)
+        tmpRow("Acct") = "A2" : tmpRow("Note") = "second"
+        tmpDS.Row_AddOrUpdate(tmpRow, tmpAdd)
+        tmpRow = tmpDS.Row_GetOrCreate("SELECT * FROM PatientHistory WHERE Acct = 'A2'", tmpAdd)
+        Assert.False(tmpAdd)
+        tmpRow("Note") = "changed"
+        tmpDS.Row_AddOrUpdate(tmpRow, tmpAdd)
+        Assert.Equal("changed", Db.Exec("SELECT Note FROM PatientHistory WHERE Acct = 'A2'"))
+        Assert.Equal(2, tmpDS.DS_Get("SELECT * FROM PatientHistory").Tables(0).Rows.Count)
+
+        'IF NOT EXISTS ... INSERT ... ELSE ... UPDATE, as built for a row
+        tmpRow = tmpDS.Row_New()
+        tmpRow("Acct") = "A3" : tmpRow("Note") = "it's new"
+        tmpDS.ExecuteNonQuery(tmpDS.Row_AddOrUpdate_IfExists_SQL(tmpRow, "Acct", "ID"))
+        tmpRow("Note") = "updated"
+        Assert.Equal("OK", tmpDS.ExecuteNonQueryCEH(tmpDS.Row_AddOrUpdate_IfExists_SQL(tmpRow, "Acct", "ID")))
+        Assert.Equal(1L, CLng(Db.Exec("SELECT COUNT(*) FROM PatientHistory WHERE Acct = 'A3' AND Note = 'updated'")))
+        Assert.StartsWith("ERROR: ", tmpDS.ExecuteNonQueryCEH("UPDATE NoSuchTable SET x = 1"))
+        Using tmpReader = tmpDS.ExecuteReader("SELECT Acct FROM PatientHistory ORDER BY Acct")
+            Assert.True(tmpReader.Read())
+            Assert.Equal("A1", tmpReader(0))
+        End Using
+        Assert.Empty(UI.Messages)
+    End Sub
 End Class

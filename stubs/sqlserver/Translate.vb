@@ -76,6 +76,7 @@ Public Module Translate
                 If (u = "END" OrElse u = "ELSE") AndAlso caseDepth > 0 Then starts = False
                 If u = "SELECT" Then starts = Not (first = "INSERT" AndAlso Not seenValues) AndAlso first <> "CREATE" AndAlso Not {"UNION", "ALL", "EXCEPT", "INTERSECT"}.Contains(prev)
                 If u = "SET" Then starts = Not (first = "UPDATE" AndAlso Not seenSet)
+                If u = "IF" AndAlso {"TABLE", "VIEW", "INDEX"}.Contains(prev) Then starts = False 'DROP TABLE IF EXISTS
                 If first = "BEGIN" OrElse first = "END" OrElse first = "ELSE" Then starts = True
                 If starts Then finish()
             End If
