@@ -25,9 +25,25 @@ Public Class BelriVelXNetTests
             'User does not exist, Location not valid for user: the local password decides
             Assert.Equal("Navigator signed on: XLOCAL at MAIN", SignInOnce("XLOCAL", "Local1!pass"))
             Assert.Equal("Navigator signed on: ELSEWHERE at MAIN", SignInOnce("ELSEWHERE", "Else1!pass"))
+            'the password changed on the sign-on changes the XNet password too
+            Using tmpForm = BelriVelSignOnTests.OpenSignOn()
+                tmpForm.txtUserID.Text = "XUSER"
+                UI.OnDialog = Sub(d)
+                                  Dim tmpChange = CType(d, frmPasswordChange)
+                                  tmpChange.txtOldPassword.Text = "XNetPass1!"
+                                  tmpChange.txtPassword.Text = "XNetNew1!x"
+                                  tmpChange.txtConfirmPassword.Text = "XNetNew1!x"
+                                  tmpChange.cmdSave.PerformClick()
+                              End Sub
+                tmpForm.cmdChangePassword.PerformClick()
+                Assert.Equal("Password changed.", UI.Messages.Last())
+                BelriVelSignOnTests.NavigatorShown()
+            End Using
+            Db.Exec("UPDATE SecUser SET PasswordEncrypted = @p0 WHERE UserID = 'XUSER'", Db.Encrypted("LocalOnly1!"))
+            Assert.Equal("Navigator signed on: XUSER at MAIN", SignInOnce("XUSER", "XNetNew1!x"))
             'the service cannot be reached: the local password decides
             Process.Start("pkill", "-f XNetStub.exe").WaitForExit()
-            Assert.Equal("Navigator signed on: XUSER at MAIN", SignInOnce("XUSER", "XNetPass1!"))
+            Assert.Equal("Navigator signed on: XUSER at MAIN", SignInOnce("XUSER", "XNetNew1!x"))
         Finally
             Db.Exec("DELETE FROM Config WHERE Type IN ('XNETCLIENT', 'XNETCLIENTSECRET', 'NAVNETID')")
         End Try

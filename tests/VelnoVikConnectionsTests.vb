@@ -108,4 +108,51 @@ Public Class VelnoVikConnectionsTests
             Assert.Contains("Arguments=Dev", IO.File.ReadAllText(tmpLink))
         End Using
     End Sub
+
+    <Fact>
+    Public Sub WithoutAnIniADefaultOneIsMade()
+        UI.Reset()
+        For Each tmpIni In IO.Directory.GetFiles(Application.StartupPath, "*.ini").Where(Function(f) IO.Path.GetFileName(f).ToLower() = "mellafen.ini")
+            IO.File.Delete(tmpIni)
+        Next
+        Dim tmpPath = Environment.GetFolderPath(Environment.SpecialFolder.CommonApplicationData) & "/Mellafen/Navigator/Mellafen.INI"
+        IO.Directory.CreateDirectory(IO.Path.GetDirectoryName(tmpPath))
+        IO.File.Delete(tmpPath)
+        cINI = New clsIni
+        Using tmpForm As New frmConnections
+            tmpForm.Show()
+            UI.Pump(0.3)
+            Assert.Empty(tmpForm.lvwCNN.Items)
+        End Using
+        Dim tmpText = IO.File.ReadAllText(tmpPath)
+        Assert.Contains("CNN=server=[ip_address];database=[db_name];User ID=[user_id];Password=", tmpText)
+        Assert.Contains("LOCALBIN=", tmpText)
+    End Sub
+
+    <Fact>
+    Public Sub EditRenamesAConnectionAndConfigOpensTheIni()
+        Using tmpForm = Open("Dev", "Prod")
+            Dim tmpEdit As New frmConnectionEdit
+            tmpEdit.Show()
+            tmpEdit.txtName.Text = "Prod"
+            tmpEdit.txtServer.Text = "other"
+            tmpEdit.cmdOK.PerformClick()
+            Assert.Equal("Prod already exists.", UI.Messages.Last())
+            tmpEdit = New frmConnectionEdit With {.gName = "Prod"}
+            tmpEdit.Show()
+            Assert.Equal("other", tmpEdit.txtServer.Text)
+            tmpEdit.txtName.Text = "Test"
+            tmpEdit.cmdOK.PerformClick()
+            Assert.Equal({"Dev", "Test"}, tmpForm.lvwCNN.Items.Cast(Of ListViewItem).Select(Function(i) i.Text))
+            Dim tmpIni As New BelriVel.clsIni
+            tmpIni.LoadFile(IniPath)
+            Assert.StartsWith("server=other;database=SMXBASE;", tmpIni.Find("Test", "CNN"))
+            Assert.Equal("NOT FOUND", tmpIni.Find("Prod", "CNN"))
+
+            Dim tmpLog = IO.Path.Combine(IO.Path.GetTempPath(), "mellafen-stubs.log")
+            IO.File.WriteAllText(tmpLog, "")
+            tmpForm.clsINI.PerformClick()
+            Assert.True(UI.PumpUntil(Function() IO.File.ReadAllText(tmpLog).Replace("\", "/").Contains("NOTEPAD.EXE " & IniPath), 10))
+        End Using
+    End Sub
 End Class
