@@ -37,7 +37,11 @@ Public Class BelriVelDiagnosticTests
         Assert.Equal({"frmRecoveryEthernet", "frmRecoveryTCP", "frmRecoverySQL"}, tmpRecovery)
         Assert.Equal("Shortcut created.", UI.Messages.Last())
         Assert.Contains("TargetPath=" & Application.StartupPath & "/BelriVel.exe", IO.File.ReadAllText(tmpLink))
-        Assert.True(UI.PumpUntil(Function() Process.Start("pkill", "-f Mellafen.Tests.VelnoVik.exe").WaitForExit(5000) AndAlso True, 1))
+        Assert.True(UI.PumpUntil(Function()
+                                     Dim tmpKill = Process.Start("pkill", "-f Mellafen.Tests.VelnoVik.exe")
+                                     tmpKill.WaitForExit()
+                                     Return tmpKill.ExitCode = 0 'a VelnoVik.exe was running
+                                 End Function, 10), "the connections manager was not started")
     End Sub
 
     <Fact>
