@@ -11,6 +11,8 @@ Public Class BelriVelDiagnosticTests
         IO.Directory.CreateDirectory(IO.Path.GetDirectoryName(tmpLink))
         IO.File.Delete(tmpLink)
         gLocalFilePath = IO.Path.Combine(Application.StartupPath, "VelnoVik.exe") 'as a fresh start has it
+        Dim tmpOther = Process.Start(Db.Root & "/build/BelriVel/BelriVel", Db.Root & "/build/BelriVel/BelriVel.exe") 'another sign-on, started as the README says
+        Assert.True(UI.PumpUntil(Function() Process.GetProcessesByName("BelriVel").Any(Function(p) p.Id = tmpOther.Id)))
         Using tmpForm = BelriVelSignOnTests.OpenSignOn()
             UI.OnDialog = Sub(d)
                               Dim tmpDiag = CType(d, frmDiagnostic)
@@ -26,6 +28,7 @@ Public Class BelriVelDiagnosticTests
                               tmpDiag.cmdCreateShortcut.PerformClick()
                               tmpDiag.cmdEndAll.PerformClick()
                               Assert.Equal("End process completed.", tmpDiag.lblStatus.Text)
+                              Assert.True(tmpOther.WaitForExit(10000), "End All Navigators left the other BelriVel running")
                               tmpDiag.cmdConnections.PerformClick()
                           End Sub
             GetType(frmMain2).GetMethod("cmdConfig_Click", Reflection.BindingFlags.NonPublic Or Reflection.BindingFlags.Instance).Invoke(tmpForm, {Nothing, Nothing})
