@@ -11,7 +11,10 @@ Public Class BelriVelDiagnosticTests
         IO.Directory.CreateDirectory(IO.Path.GetDirectoryName(tmpLink))
         IO.File.Delete(tmpLink)
         gLocalFilePath = IO.Path.Combine(Application.StartupPath, "VelnoVik.exe") 'as a fresh start has it
-        Dim tmpOther = Process.Start(Db.Root & "/build/BelriVel/BelriVel", Db.Root & "/build/BelriVel/BelriVel.exe") 'another sign-on, started as the README says
+        Dim tmpOtherExe = IO.Path.Combine(IO.Path.GetTempPath(), "mellafen-endall", "BelriVel.exe") 'a copy with no INI beside it stays at its message
+        IO.Directory.CreateDirectory(IO.Path.GetDirectoryName(tmpOtherExe))
+        IO.File.Copy(Db.Root & "/build/BelriVel/BelriVel.exe", tmpOtherExe, True)
+        Dim tmpOther = Process.Start(Db.Root & "/build/BelriVel/BelriVel", tmpOtherExe) 'another sign-on, through the runtime named BelriVel as the README starts it
         Assert.True(UI.PumpUntil(Function() Process.GetProcessesByName("BelriVel").Any(Function(p) p.Id = tmpOther.Id)))
         Using tmpForm = BelriVelSignOnTests.OpenSignOn()
             UI.OnDialog = Sub(d)

@@ -6,6 +6,7 @@ Public Class BelriVelPasswordTests
     <Fact>
     Public Sub ChangePasswordChecksEachRuleThenSavesAndSignsIn()
         Db.AddUser("CHANGER", "Old1!pass")
+        Db.Exec("UPDATE SecUser SET PWLastChanged = GETDATE() WHERE UserID = 'CHANGER'") 'a time the server set, as the sample's
         Db.Exec("INSERT INTO SecPrevPass (UserID, DateTime, PasswordEncrypted) VALUES ('CHANGER', @p0, @p1)", Now, Db.Encrypted("Used1!pass"))
         Dim tmpAnswers As New List(Of String)
         Dim tmpStrength As New List(Of Integer)

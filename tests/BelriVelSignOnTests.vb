@@ -40,11 +40,14 @@ Public Class BelriVelSignOnTests
     <Fact>
     Public Sub SignInFetchesAndStartsTheNavigator()
         Db.AddUser("NAVUSER", "Good1!pass")
+        Db.Exec("UPDATE SecUser SET Location = 'NORTH' WHERE UserID = 'NAVUSER'")
         IO.File.Delete(BinPath & "SMXNAV.DLL")
         Using tmpForm = OpenSignOn()
             Assert.Equal("MAIN", tmpForm.cmbLocation.Text)
+            tmpForm.txtUserID.Text = "navuser"
+            GetType(frmMain2).GetMethod("txtUserID_Leave", Reflection.BindingFlags.NonPublic Or Reflection.BindingFlags.Instance).Invoke(tmpForm, {Nothing, Nothing}) 'the user's location is picked on leaving the field
             Assert.True(SignIn(tmpForm, "navuser", "Good1!pass") = "", String.Join(" | ", UI.Messages))
-            Assert.Equal("Navigator signed on: NAVUSER at MAIN", NavigatorShown())
+            Assert.Equal("Navigator signed on: NAVUSER at NORTH", NavigatorShown())
             Assert.True(IO.File.Exists(BinPath & "SMXNAV.DLL"))
             Assert.Equal("TRUE", cINI.Find("MELLAFEN", "LASTSTARTUPSUCESSFUL", "", False))
             Assert.Equal("navuser", cINI.Find("MELLAFEN", "LASTUSER", "", False))

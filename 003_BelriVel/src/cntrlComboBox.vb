@@ -151,6 +151,7 @@ Public Class cntrlComboBox
     End Sub
 
     Private Sub ComboBox1_SelectedIndexChanged(sender As Object, e As EventArgs) Handles ComboBox1.SelectedIndexChanged
+        Me.Text = ComboBox1.Text 'Mono's DropDownList raises no TextChanged for a new selection, as Windows does
         ComboBox1.Select(ComboBox1.Text.Length, 0)
     End Sub
 

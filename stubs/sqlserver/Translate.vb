@@ -141,7 +141,8 @@ Public Module Translate
             ElseIf u = "@@IDENTITY" Then
                 sb.Append("last_insert_rowid()")
             ElseIf u = "GETDATE" Then
-                sb.Append("strftime('%Y-%m-%d %H:%M:%f','now','localtime')")
+                'datetime keeps 1/300 s (25920000 a day), so a time read back compares equal to the stored one
+                sb.Append("strftime('%Y-%m-%d %H:%M:%f',ROUND(julianday('now','localtime')*25920000)/25920000.0)")
                 i += 3 : Continue Do
             ElseIf u = "ISNULL" Then
                 sb.Append("IFNULL")
