@@ -8,11 +8,11 @@ Imports BelriVel
 Public Class BelriVelSignOnTests
     Friend Shared BinPath As String = IO.Path.Combine(IO.Path.GetTempPath(), "mellafen-tests-bin") & "/"
 
-    'Writes mellafen.ini beside the program and opens frmMain2 until its sign-on page shows.
+    'Writes Mellafen.INI beside the program and opens frmMain2 until its sign-on page shows.
     Friend Shared Function OpenSignOn(Optional pExtra As String = "") As frmMain2
         UI.Reset()
         Db.Exec("UPDATE Programs SET DateTime = @p0 WHERE ProgramName = 'BelriVel.exe'", IO.File.GetLastWriteTime(Application.ExecutablePath))
-        IO.File.WriteAllText(IO.Path.Combine(Application.StartupPath, "mellafen.ini"),
+        IO.File.WriteAllText(IO.Path.Combine(Application.StartupPath, "Mellafen.INI"),
             "[MELLAFEN]" & vbCrLf & "CNN=server=nowhere;database=none;" & vbCrLf & "LOCALBIN=" & BinPath & vbCrLf & pExtra & vbCrLf &
             "[Mellafen.Tests.dll]" & vbCrLf & "CNN=" & Db.CNN & vbCrLf & "GETLATEST=YES")
         Dim tmpForm As New frmMain2
@@ -40,14 +40,15 @@ Public Class BelriVelSignOnTests
     <Fact>
     Public Sub SignInFetchesAndStartsTheNavigator()
         Db.AddUser("NAVUSER", "Good1!pass")
-        Db.Exec("UPDATE SecUser SET Location = 'NORTH' WHERE UserID = 'NAVUSER'")
+        Db.AddUser("O'NEIL", "Good1!pass")
+        Db.Exec("UPDATE SecUser SET Location = 'NORTH' WHERE UserID = 'O''NEIL'")
         IO.File.Delete(BinPath & "SMXNAV.DLL")
-        Using tmpForm = OpenSignOn()
-            Assert.Equal("MAIN", tmpForm.cmbLocation.Text)
+        Using tmpForm = OpenSignOn("LASTUSER=O'NEIL")
+            Assert.Equal("NORTH", tmpForm.cmbLocation.Text) 'the last user's location
             tmpForm.txtUserID.Text = "navuser"
             GetType(frmMain2).GetMethod("txtUserID_Leave", Reflection.BindingFlags.NonPublic Or Reflection.BindingFlags.Instance).Invoke(tmpForm, {Nothing, Nothing}) 'the user's location is picked on leaving the field
             Assert.True(SignIn(tmpForm, "navuser", "Good1!pass") = "", String.Join(" | ", UI.Messages))
-            Assert.Equal("Navigator signed on: NAVUSER at NORTH", NavigatorShown())
+            Assert.Equal("Navigator signed on: NAVUSER at MAIN", NavigatorShown())
             Assert.True(IO.File.Exists(BinPath & "SMXNAV.DLL"))
             Assert.Equal("TRUE", cINI.Find("MELLAFEN", "LASTSTARTUPSUCESSFUL", "", False))
             Assert.Equal("navuser", cINI.Find("MELLAFEN", "LASTUSER", "", False))
@@ -124,7 +125,7 @@ Public Class BelriVelSignOnTests
         Using tmpForm = OpenSignOn("LASTSTARTUPSUCESSFUL=FALSE")
             Assert.Equal("Waiting 1 secs since last attempt was not successful", tmpForm.lblWait.Text)
         End Using
-        For Each tmpIni In IO.Directory.GetFiles(Application.StartupPath, "*.ini").Where(Function(f) IO.Path.GetFileName(f).ToLower() = "mellafen.ini")
+        For Each tmpIni In IO.Directory.GetFiles(Application.StartupPath).Where(Function(f) IO.Path.GetFileName(f).ToLower() = "mellafen.ini")
             IO.File.Delete(tmpIni)
         Next
         UI.Reset()
@@ -143,6 +144,7 @@ Public Class BelriVelSignOnTests
         Dim tmpCN As New clsCN(Db.CNN.Replace("Password=Mellafen#1", "Password=wrong"))
         Assert.Contains("clsCN\New\Error CNN-", UI.Messages(0))
         Assert.Contains("Login failed for user 'sa'.", UI.Messages(0))
+        Assert.Contains(";Password=***** Err-", UI.Messages(0))
         Assert.Equal(ConnectionState.Closed, tmpCN.gCNN.State)
     End Sub
 
@@ -157,7 +159,7 @@ Public Class BelriVelSignOnTests
         IO.File.SetLastWriteTime(tmpExe, New Date(2020, 1, 1))
         Dim tmpRowTime = New Date(2026, 6, 1, 8, 30, 0)
         Db.Exec("UPDATE Programs SET DateTime = @p0 WHERE ProgramName = 'BelriVel.exe'", tmpRowTime)
-        IO.File.WriteAllText(IO.Path.Combine(tmpDir, "mellafen.ini"), "[MELLAFEN]" & vbCrLf & "CNN=" & Db.CNN & vbCrLf & "LOCALBIN=" & BinPath)
+        IO.File.WriteAllText(IO.Path.Combine(tmpDir, "Mellafen.INI"), "[MELLAFEN]" & vbCrLf & "CNN=" & Db.CNN & vbCrLf & "LOCALBIN=" & BinPath)
         Process.Start(New ProcessStartInfo("mono", """" & tmpExe & """ -u=UPDATER -p=Good1!pass") With {.UseShellExecute = False})
         Try
             Dim tmpEnd = Now.AddSeconds(60) 'the programs run in their own processes

@@ -18,14 +18,19 @@ Public Module Db
 
     Private Sub EnsureStarted()
         If started Then Return
-        Dim p = Process.Start(New ProcessStartInfo("bash", """" & Root & "/stubs/sqlserver/start"" " & Port & " /tmp/mellafen-tests.db") With {.UseShellExecute = False, .RedirectStandardOutput = True})
-        Dim pid = p.StandardOutput.ReadLine()
-        p.WaitForExit()
-        If p.ExitCode <> 0 Then Throw New Exception("SQL Server stand-in did not start")
-        SqlPid = CInt(pid)
+        SqlPid = StartSql(Port, "/tmp/mellafen-tests.db").Id
         AddHandler AppDomain.CurrentDomain.ProcessExit, Sub() Process.GetProcessById(SqlPid).Kill()
         started = True
     End Sub
+
+    ''' <summary>Starts a SQL Server stand-in on pPort with a fresh database; returns its process.</summary>
+    Public Function StartSql(pPort As Integer, pDb As String) As Process
+        Dim p = Process.Start(New ProcessStartInfo("bash", """" & Root & "/stubs/sqlserver/start"" " & pPort & " " & pDb) With {.UseShellExecute = False, .RedirectStandardOutput = True})
+        Dim pid = p.StandardOutput.ReadLine()
+        p.WaitForExit()
+        If p.ExitCode <> 0 Then Throw New Exception("SQL Server stand-in did not start")
+        Return Process.GetProcessById(CInt(pid))
+    End Function
 
     ''' <summary>(Re)starts the XNet stand-in (stubs/xnet/start) with a data file of the tests' folder.</summary>
     Public Sub StartXNet(Optional pData As String = "xnet-test.json")
@@ -54,7 +59,11 @@ Public Module Db
     End Function
 
     Public Function Exec(pSql As String, ParamArray pValues As Object()) As Object
-        Using cn As New SqlConnection(CNN), cmd As New SqlCommand(pSql, cn)
+        Return ExecOn(CNN, pSql, pValues)
+    End Function
+
+    Public Function ExecOn(pCNN As String, pSql As String, ParamArray pValues As Object()) As Object
+        Using cn As New SqlConnection(pCNN), cmd As New SqlCommand(pSql, cn)
             For k = 0 To pValues.Length - 1
                 cmd.Parameters.AddWithValue("@p" & k, pValues(k))
             Next

@@ -15,7 +15,7 @@ Public Class SmokeTests
     <Fact>
     Public Sub VelnoVikMainWindowOpens()
         UI.Reset()
-        IO.File.WriteAllText(IO.Path.Combine(Application.StartupPath, "Mellafen.ini"), "[MELLAFEN]" & vbCrLf & "CNN=server=a;database=b;User ID=c;Password=d" & vbCrLf & "[CNNS]" & vbCrLf & "SERVER=Dev" & vbCrLf & "[Dev]" & vbCrLf & "CNN=server=a;database=b;User ID=c;Password=d")
+        IO.File.WriteAllText(IO.Path.Combine(Application.StartupPath, "Mellafen.INI"), "[MELLAFEN]" & vbCrLf & "CNN=server=a;database=b;User ID=c;Password=d" & vbCrLf & "[CNNS]" & vbCrLf & "SERVER=Dev" & vbCrLf & "[Dev]" & vbCrLf & "CNN=server=a;database=b;User ID=c;Password=d")
         Using tmpForm As New VelnoVik.frmConnections
             tmpForm.Show()
             UI.Pump(0.5)

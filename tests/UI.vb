@@ -74,6 +74,13 @@ Public Module UI
         PumpUntil(Function() Now > tmpEnd, CInt(pSeconds) + 1)
     End Sub
 
+    ''' <summary>Ends the processes whose command line matches pPattern (pkill -f); True when there was one.</summary>
+    Public Function EndProcess(pPattern As String) As Boolean
+        Dim p = Process.Start("pkill", "-f " & pPattern)
+        p.WaitForExit()
+        Return p.ExitCode = 0
+    End Function
+
     Public Function Field(pObject As Object, pName As String) As Object
         Return pObject.GetType().GetField(pName, BindingFlags.NonPublic Or BindingFlags.Public Or BindingFlags.Instance).GetValue(pObject)
     End Function

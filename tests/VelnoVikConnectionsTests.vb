@@ -1,9 +1,9 @@
 Imports Xunit
 Imports VelnoVik
 
-''' <summary>The connections manager as VelnoVik.exe runs it, on the Mellafen.ini beside it.</summary>
+''' <summary>The connections manager as VelnoVik.exe runs it, on the Mellafen.INI beside it.</summary>
 Public Class VelnoVikConnectionsTests
-    Private IniPath As String = IO.Path.Combine(Application.StartupPath, "Mellafen.ini")
+    Private IniPath As String = IO.Path.Combine(Application.StartupPath, "Mellafen.INI")
 
     Private Function Open(ParamArray pConnections As String()) As frmConnections
         UI.Reset()
@@ -73,10 +73,11 @@ Public Class VelnoVikConnectionsTests
             tmpForm.lvwCNN.SelectedItems.Clear()
             tmpForm.cmdDelete.PerformClick()
             Assert.Equal("No connection selected", UI.Messages.Last())
-            tmpForm.lvwCNN.Items(1).Selected = True
+            tmpForm.lvwCNN.Items(0).Selected = True
             tmpForm.cmdDelete.PerformClick()
-            Assert.Equal({"Dev"}, tmpForm.lvwCNN.Items.Cast(Of ListViewItem).Select(Function(i) i.Text))
-            Assert.DoesNotContain("Prod", IO.File.ReadAllText(IniPath))
+            Assert.Equal({"Prod"}, tmpForm.lvwCNN.Items.Cast(Of ListViewItem).Select(Function(i) i.Text))
+            Assert.DoesNotContain("[Dev]", IO.File.ReadAllText(IniPath))
+            Assert.DoesNotContain("SERVER=Dev", IO.File.ReadAllText(IniPath))
         End Using
     End Sub
 
@@ -86,13 +87,14 @@ Public Class VelnoVikConnectionsTests
             tmpForm.lvwCNN.SelectedItems.Clear()
             tmpForm.lvwCNN.Items(1).Selected = True
             tmpForm.chkAllow.Checked = True
-            tmpForm.chkStart.Checked = False
+            tmpForm.chkStart.Checked = True
             tmpForm.cmdOK.PerformClick()
             Dim tmpIni As New BelriVel.clsIni
             tmpIni.LoadFile(IniPath)
             Assert.Equal("server=a;database=SMXBASE;User ID=u;Password=pw-Prod", tmpIni.Find("MELLAFEN", "CNN"))
             Assert.Equal("NEVER", tmpIni.Find("MELLAFEN", "WAN"))
             Assert.Equal("YES", tmpIni.Find("MELLAFEN", "MULTISESSION"))
+            Assert.True(UI.PumpUntil(Function() UI.EndProcess("Mellafen.Tests.BelriVel.exe"), 20), "BelriVel.exe beside the program was not started")
         End Using
     End Sub
 
@@ -112,12 +114,11 @@ Public Class VelnoVikConnectionsTests
     <Fact>
     Public Sub WithoutAnIniADefaultOneIsMade()
         UI.Reset()
-        For Each tmpIni In IO.Directory.GetFiles(Application.StartupPath, "*.ini").Where(Function(f) IO.Path.GetFileName(f).ToLower() = "mellafen.ini")
-            IO.File.Delete(tmpIni)
-        Next
         Dim tmpPath = Environment.GetFolderPath(Environment.SpecialFolder.CommonApplicationData) & "/Mellafen/Navigator/Mellafen.INI"
         IO.Directory.CreateDirectory(IO.Path.GetDirectoryName(tmpPath))
-        IO.File.Delete(tmpPath)
+        For Each tmpIni In IO.Directory.GetFiles(Application.StartupPath).Concat(IO.Directory.GetFiles(IO.Path.GetDirectoryName(tmpPath))).Where(Function(f) IO.Path.GetFileName(f).ToLower() = "mellafen.ini")
+            IO.File.Delete(tmpIni)
+        Next
         cINI = New clsIni
         Using tmpForm As New frmConnections
             tmpForm.Show()
@@ -126,7 +127,7 @@ Public Class VelnoVikConnectionsTests
         End Using
         Dim tmpText = IO.File.ReadAllText(tmpPath)
         Assert.Contains("CNN=server=[ip_address];database=[db_name];User ID=[user_id];Password=", tmpText)
-        Assert.Contains("LOCALBIN=", tmpText)
+        Assert.Contains("LOCALBIN=" & IO.Path.GetDirectoryName(Application.StartupPath) & "\BIN\", tmpText)
     End Sub
 
     <Fact>
@@ -138,10 +139,12 @@ Public Class VelnoVikConnectionsTests
             tmpEdit.txtServer.Text = "other"
             tmpEdit.cmdOK.PerformClick()
             Assert.Equal("Prod already exists.", UI.Messages.Last())
+            tmpEdit.Close()
             tmpEdit = New frmConnectionEdit With {.gName = "Prod"}
             tmpEdit.Show()
-            Assert.Equal("other", tmpEdit.txtServer.Text)
+            Assert.Equal("a", tmpEdit.txtServer.Text) 'the refused add left Prod as it was
             tmpEdit.txtName.Text = "Test"
+            tmpEdit.txtServer.Text = "other"
             tmpEdit.cmdOK.PerformClick()
             Assert.Equal({"Dev", "Test"}, tmpForm.lvwCNN.Items.Cast(Of ListViewItem).Select(Function(i) i.Text))
             Dim tmpIni As New BelriVel.clsIni

@@ -20,6 +20,10 @@ Public Class VelnoVikDataLayerTests
         tmpRow("DefaultLocation") = "X"
         tmpDS.Update()
         Assert.Equal("X", Db.Exec("SELECT DefaultLocation FROM LocationMst WHERE Name = 'SOUTH'"))
+        Using tmpReader = tmpDS.ExecuteReader("SELECT DefaultLocation FROM LocationMst WHERE Name = 'SOUTH'")
+            Assert.True(tmpReader.Read())
+            Assert.Equal("X", tmpReader(0))
+        End Using
 
         Dim tmpLog = "AuditLog|NOCACHE"
         Dim tmpLogDS As New clsDataSet(tmpLog, tmpCNN.gCNN)
@@ -35,8 +39,12 @@ Public Class VelnoVikDataLayerTests
     Public Sub ConnectionOpensQueriesWithQuotesFixed()
         UI.Reset()
         Dim tmpCNN As New clsCNN(Db.CNN)
-        tmpCNN.Execute("DELETE FROM LocationMst WHERE Name = 'O''Brien'")
-        tmpCNN.Execute("INSERT INTO LocationMst (Name, DefaultLocation) VALUES ('O''Brien', 'N')")
+        tmpCNN.Execute("DELETE FROM LocationMst WHERE Name IN ('O''Brien', 'Jones''')")
+        tmpCNN.Execute("INSERT INTO LocationMst (Name, DefaultLocation) VALUES ('O''Brien', 'N'), ('Jones''', 'N')")
+        Assert.Equal(1, tmpCNN.Open("SELECT * FROM LocationMst WHERE Name = 'Jones'' AND DefaultLocation = 'N'").Tables(0).Rows.Count)
+        'a reader still open on the shared connection: Open retries the query alone once it is closed
+        Dim tmpReader = New SqlClient.SqlCommand("SELECT Name FROM LocationMst", tmpCNN.gCNN).ExecuteReader()
+        Threading.Tasks.Task.Delay(200).ContinueWith(Sub(t) tmpReader.Close())
         Assert.Equal(1, tmpCNN.Open("SELECT * FROM LocationMst WHERE Name = 'O'Brien' AND DefaultLocation = 'N'").Tables(0).Rows.Count)
         Dim tmpSchema = tmpCNN.OpenSchema("SELECT * FROM LocationMst")
         Assert.Equal(0, tmpSchema.Tables(0).Rows.Count)

@@ -30,10 +30,11 @@ Public Class VelnoVikErrorDialogTests
         Assert.Equal("False,True,True", UI.Messages(3))
 
         UI.OnDialog = Answer(Nothing)
-        cFrmBTErr.flgRetry = False
+        cFrmBTErr = New frmBTErr
         Dim tmpStart = Now
         cFrmBTErr.ErrorEvent("Auto", 6, , , , 2)
         Assert.True(cFrmBTErr.flgRetry)
+        Assert.Equal("RETRY", cFrmBTErr.pRtn)
         Assert.Equal("Retrying", cFrmBTErr.Status.Text)
         Assert.InRange(Now.Subtract(tmpStart).TotalSeconds, 2, 10)
     End Sub

@@ -17,29 +17,74 @@ Public Class ZalreLixLauncherTests
 
     'Ends the BelriVel.exe that the launcher started; True when there was one.
     Private Function StopNavigator() As Boolean
-        Dim p = Process.Start("pkill", "-f Mellafen.Navigator.BelriVel.exe")
-        p.WaitForExit()
-        Return p.ExitCode = 0
+        Return UI.EndProcess("Mellafen.Navigator.BelriVel.exe")
     End Function
 
+    'The installed Mellafen.INI's value of pItem in [MELLAFEN], as the programs read it.
+    Private Function Installed(pItem As String) As String
+        Dim tmpIni As New BelriVel.clsIni
+        tmpIni.LoadFile(Folder & "/Navigator/Mellafen.INI")
+        Return tmpIni.Find("MELLAFEN", pItem)
+    End Function
+
+    'The launcher installs and starts the sign-on; the launcher run again, and the connections manager, change the
+    'one INI that the next sign-on connects with.
     <Fact>
     Public Sub SignInInstallsAndStartsTheNavigator()
         Db.StartXNet()
+        Db.AddUser("LAUNCHUSER", "Launch1!x")
         If IO.Directory.Exists(Folder) Then IO.Directory.Delete(Folder, True)
-        Dim tmpForm = SignIn("LAUNCHUSER", "Launch1!x")
-        Assert.True(tmpForm.IsDisposed, tmpForm.lblError.Text)
-        Assert.True(IO.Directory.Exists(Folder & "/Bin/CACHE"))
-        Assert.Equal(IO.File.ReadAllBytes(Db.Root & "/build/BelriVel/BelriVel.exe"), IO.File.ReadAllBytes(Folder & "/Navigator/BelriVel.exe"))
-        Assert.Equal(IO.File.ReadAllBytes(Db.Root & "/build/VelnoVik/VelnoVik.exe"), IO.File.ReadAllBytes(Folder & "/Navigator/VelnoVik.exe"))
-        Assert.Contains("Password=$$", IO.File.ReadAllText(Folder & "/Navigator/Mellafen.INI"))
-        Dim tmpIni As New BelriVel.clsIni
-        tmpIni.LoadFile(Folder & "/Navigator/Mellafen.INI")
-        Assert.Equal("server=127.0.0.1,14330;database=SMXBASE;User ID=sa;Password=Mellafen#1;", tmpIni.Find("MELLAFEN", "CNN"))
-        Assert.Equal(tmpIni.Find("MELLAFEN", "CNN"), tmpIni.Find("LAUNCHER", "CNN"))
-        Assert.Equal("LAUNCHER", tmpIni.Find("CNNS", "SERVER"))
-        Assert.Equal("YES", tmpIni.Find("MELLAFEN", "MULTISESSION"))
-        Assert.Equal(Environment.GetFolderPath(Environment.SpecialFolder.CommonApplicationData) & "\Mellafen\Bin\", tmpIni.Find("MELLAFEN", "LOCALBIN"))
-        Assert.True(UI.PumpUntil(Function() StopNavigator(), 10), "BelriVel.exe was not started")
+        Dim tmpInsideCNN = "server=127.0.0.1,14339;database=SMXBASE;User ID=sa;Password=Mellafen#1;"
+        Dim tmpInside = Db.StartSql(14339, "/tmp/mellafen-inside.db") 'the Inside server answers, so its string is kept
+        Try
+            Dim tmpForm = SignIn("LAUNCHUSER", "Launch1!x")
+            Assert.True(tmpForm.IsDisposed, tmpForm.lblError.Text)
+            Assert.True(IO.Directory.Exists(Folder & "/Bin/CACHE"))
+            Assert.Equal(IO.File.ReadAllBytes(Db.Root & "/build/BelriVel/BelriVel.exe"), IO.File.ReadAllBytes(Folder & "/Navigator/BelriVel.exe"))
+            Assert.Equal(IO.File.ReadAllBytes(Db.Root & "/build/VelnoVik/VelnoVik.exe"), IO.File.ReadAllBytes(Folder & "/Navigator/VelnoVik.exe"))
+            Assert.Contains("Password=$$", IO.File.ReadAllText(Folder & "/Navigator/Mellafen.INI"))
+            Dim tmpIni As New BelriVel.clsIni
+            tmpIni.LoadFile(Folder & "/Navigator/Mellafen.INI")
+            Assert.Equal(tmpInsideCNN, tmpIni.Find("MELLAFEN", "CNN"))
+            Assert.Equal(tmpIni.Find("MELLAFEN", "CNN"), tmpIni.Find("LAUNCHER", "CNN"))
+            Assert.Equal("LAUNCHER", tmpIni.Find("CNNS", "SERVER"))
+            Assert.Equal("YES", tmpIni.Find("MELLAFEN", "MULTISESSION"))
+            Assert.Equal(Environment.GetFolderPath(Environment.SpecialFolder.CommonApplicationData) & "\Mellafen\Bin\", tmpIni.Find("MELLAFEN", "LOCALBIN"))
+            Assert.True(UI.PumpUntil(Function() Installed("LASTSTARTUPSUCESSFUL") <> "NOT FOUND", 30), "the sign-on did not save the INI")
+            Assert.True(StopNavigator(), "BelriVel.exe was not started")
+            tmpInside.Kill()
+            tmpInside.WaitForExit()
+
+            'Only the Outside server is up: the launcher writes its string and the sign-on connects with it
+            tmpForm = SignIn("LAUNCHUSER", "Launch1!x")
+            Assert.True(tmpForm.IsDisposed, tmpForm.lblError.Text)
+            Assert.True(UI.PumpUntil(Function() CLng(Db.Exec("SELECT COUNT(*) FROM AuditLog WHERE Action = 'LOGIN' AND UserID = 'LAUNCHUSER'")) > 0, 60), "no sign-in on the Outside server")
+            StopNavigator()
+
+            'The connections manager, with no INI beside it, makes the Inside connection current in the installed one
+            tmpInside = Db.StartSql(14339, "/tmp/mellafen-inside.db")
+            For Each tmpFile In IO.Directory.GetFiles(Application.StartupPath).Where(Function(f) IO.Path.GetFileName(f).ToLower() = "mellafen.ini")
+                IO.File.Delete(tmpFile)
+            Next
+            VelnoVik.cINI = New VelnoVik.clsIni
+            Using tmpConnections As New VelnoVik.frmConnections
+                tmpConnections.Show()
+                UI.Pump(0.3)
+                Dim tmpEdit As New VelnoVik.frmConnectionEdit
+                tmpEdit.Show()
+                tmpEdit.txtName.Text = "Inside" : tmpEdit.txtServer.Text = "127.0.0.1,14339" : tmpEdit.txtUserID.Text = "sa" : tmpEdit.txtPassword.Text = "Mellafen#1"
+                tmpEdit.cmdOK.PerformClick()
+                tmpConnections.lvwCNN.SelectedItems.Clear()
+                tmpConnections.lvwCNN.FindItemWithText("Inside").Selected = True
+                tmpConnections.chkStart.Checked = False
+                tmpConnections.cmdOK.PerformClick()
+            End Using
+            Process.Start(Folder & "/Navigator/BelriVel.exe", "-u=ADMIN -p=Mellafen1!")
+            Assert.True(UI.PumpUntil(Function() CLng(Db.ExecOn(tmpInsideCNN, "SELECT COUNT(*) FROM AuditLog WHERE Action = 'LOGIN' AND UserID = 'ADMIN'")) > 0, 60), "no sign-in on the Inside server")
+        Finally
+            StopNavigator()
+            If Not tmpInside.HasExited Then tmpInside.Kill()
+        End Try
     End Sub
 
     <Fact>

@@ -115,8 +115,8 @@ L0:
 
         On Error GoTo L1
         Dim cDA As New SqlDataAdapter(pSQL, gCNN)
-L0:
         If pFixQuote Then pSQL = FixQuote(pSQL)
+L0:
         cDA.SelectCommand.CommandText = pSQL
         cDA.SelectCommand.CommandTimeout = pTimeOut
 
@@ -131,7 +131,7 @@ L1:
             intTry += 1
             Thread.Sleep(500)
             GoTo L0
-        ElseIf Err.Description.IndexOf("open datareader") > -1 And intTry <= 1 Then
+        ElseIf Err.Description.IndexOf("open DataReader") > -1 And intTry <= 1 Then
             intTry += 1
             Thread.Sleep(500)
             GoTo L0
@@ -212,9 +212,9 @@ L0:
                 If Mid(strSQL, intfo + 1, 6) = " GROUP" Then bFixIt = False
                 If bFixIt = True Then
                     strSQL = Left(strSQL, intfo) & "'" & Mid(strSQL, intfo + 1)
-                    ' This steps past the new pair so the added quote is not read as closing the
-                    ' literal.
-                    intfo = intfo + 2
+                    ' This steps onto the added quote, so the search goes on right after the new pair
+                    ' and the added quote is not read as closing the literal.
+                    intfo = intfo + 1
                 Else
                     bInQuotedString = False
                 End If

@@ -430,8 +430,6 @@ L1:
 
         ExecuteReader = vCmd.ExecuteReader
 
-        vCmd.ExecuteReader(CommandBehavior.CloseConnection)
-
         Exit Function
 
 L0:

@@ -411,7 +411,7 @@ L0:
                     Exit Function
                 End If
             Else
-                If FindSection(pSection) = False Then
+                If FindSection(pSection, False) = False Then
                     Exit Function
                 End If
 

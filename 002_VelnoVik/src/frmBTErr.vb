@@ -139,6 +139,7 @@ Public Class frmBTErr
             timRetry.Enabled = True
         Else
             Status.Text = "Retrying"
+            pRtn = "RETRY"
             flgRetry = True
             flgWait = False
         End If

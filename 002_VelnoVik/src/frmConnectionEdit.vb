@@ -170,6 +170,7 @@ Public Class frmConnectionEdit
                 End If
             Else
                 MsgBox(txtName.Text + " already exists.")
+                Exit Sub
             End If
         End If
 

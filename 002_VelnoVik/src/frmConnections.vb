@@ -18,10 +18,10 @@ Public Class frmConnections
         Dim WinDir As String = Environ("winbootdir") + "\"
         If WinDir = "\" Then WinDir = Environ("SystemRoot") & "\"
         ProgramDir = Application.StartupPath + "\"
-        Dim LocalBIN As String = Mid(Application.StartupPath, 1, InStrRev(Application.StartupPath, "\", Len(Application.StartupPath) - 1)) & "BIN\"
+        Dim LocalBIN As String = Path.GetDirectoryName(Application.StartupPath) & "\BIN\"
         'Look for INI in current folder
-        If System.IO.File.Exists(ProgramDir + "Mellafen.ini") Then       'Running from testing folder
-            IniPath = ProgramDir + "Mellafen.ini"
+        If System.IO.File.Exists(ProgramDir + "Mellafen.INI") Then       'Running from testing folder
+            IniPath = ProgramDir + "Mellafen.INI"
         Else
             IniPath = Environment.GetFolderPath(Environment.SpecialFolder.CommonApplicationData) & "\Mellafen\Navigator\Mellafen.INI"   'In production, locate and load INI from program data
         End If
@@ -92,7 +92,6 @@ Public Class frmConnections
 
     Private Sub cmdOK_Click(ByVal sender As System.Object, ByVal e As System.EventArgs) Handles cmdOK.Click
         Dim Afile As String
-        Dim i As Integer
         If lvwCNN.SelectedItems.Count > 0 Then
             Server_Change(lvwCNN.SelectedItems(0).Text)
         End If
@@ -103,9 +102,7 @@ Public Class frmConnections
         End If
         cINI.Save("")
         Me.Close()
-        Afile = Application.ExecutablePath
-        i = InStrRev(Afile, "\")
-        Afile = Mid$(Afile, 1, i)
+        Afile = Application.StartupPath & "\"
         If chkStart.Checked Then Shell("""" & Afile & "BelriVel.exe""", AppWinStyle.NormalFocus)
     End Sub
 

@@ -22,7 +22,7 @@ Public Class clsCN
 
         a = InStr(pConnectionString, "Password=")
         If a > 0 Then
-            nZ = Mid(pConnectionString, 1, a + 9) & "*****"
+            nZ = Mid(pConnectionString, 1, a + 8) & "*****"
         Else
             nZ = pConnectionString
 

@@ -52,7 +52,7 @@ Public Class frmMain
         'load the INI file
         Do Until LoadIniRslt
             If Ctr > 10 Then Exit Do
-            LoadIniRslt = cINI.LoadFile(gNavPath & "mellafen.ini", False)
+            LoadIniRslt = cINI.LoadFile(gNavPath & "Mellafen.INI", False)
             If LoadIniRslt = True Then Exit Do
             Ctr = Ctr + 1
             Threading.Thread.Sleep(1000)

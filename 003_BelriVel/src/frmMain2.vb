@@ -94,7 +94,7 @@ Public Class frmMain2
 
         Do While bln = False
             If intCnt > 10 Then Exit Do
-            bln = cINI.LoadFile(gNavPath & "mellafen.ini", False)
+            bln = cINI.LoadFile(gNavPath & "Mellafen.INI", False)
             If bln Then Exit Do
             intCnt += 1
             Thread.Sleep(1000)
@@ -310,7 +310,7 @@ Public Class frmMain2
         On Error GoTo ErrorHandler
 
 
-        location = cCN.ExecuteScalar("SELECT Location FROM SecUser WHERE UserID = '" & Replace(txtUserID.Text, "'", "") & "'")
+        location = cCN.ExecuteScalar("SELECT Location FROM SecUser WHERE UserID = '" & Replace(txtUserID.Text, "'", "''") & "'")
 
 
         Dim rs As DataSet = cCN.Open("Select * FROM LocationMst", 60)
