@@ -134,6 +134,8 @@ Public Class BelriVelSignOnTests
             Assert.True(UI.PumpUntil(Function() UI.Messages.Count > 0, 30))
             Assert.Equal("Unable to load Mellafen.ini", UI.Messages(0))
             UI.Pump(0.5) 'the program's Application.Exit ends here, not in the next test
+            tmpForm.timConnect.Enabled = False 'what timIni_Tick starts after Application.Exit would tick in the next tests
+            tmpForm.timWait.Enabled = False
         End Using
     End Sub
 
