@@ -9,12 +9,12 @@ Public Class BelriVelSignOnTests
     Friend Shared BinPath As String = IO.Path.Combine(IO.Path.GetTempPath(), "mellafen-tests-bin") & "/"
 
     'Writes Mellafen.INI beside the program and opens frmMain2 until its sign-on page shows.
-    Friend Shared Function OpenSignOn(Optional pExtra As String = "") As frmMain2
+    Friend Shared Function OpenSignOn(Optional pExtra As String = "", Optional pCNN As String = Nothing) As frmMain2
         UI.Reset()
         Db.Exec("UPDATE Programs SET DateTime = @p0 WHERE ProgramName = 'BelriVel.exe'", IO.File.GetLastWriteTime(Application.ExecutablePath))
         IO.File.WriteAllText(IO.Path.Combine(Application.StartupPath, "Mellafen.INI"),
             "[MELLAFEN]" & vbCrLf & "CNN=server=nowhere;database=none;" & vbCrLf & "LOCALBIN=" & BinPath & vbCrLf & pExtra & vbCrLf &
-            "[Mellafen.Tests.dll]" & vbCrLf & "CNN=" & Db.CNN & vbCrLf & "GETLATEST=YES")
+            "[Mellafen.Tests.dll]" & vbCrLf & "CNN=" & If(pCNN, Db.CNN) & vbCrLf & "GETLATEST=YES")
         Dim tmpForm As New frmMain2
         tmpForm.Show()
         Assert.True(UI.PumpUntil(Function() tmpForm.IsDisposed OrElse tmpForm.TabControl1.SelectedIndex = tmpForm.TabControl1.TabPages.IndexOf(tmpForm.tabSignOn)) AndAlso Not tmpForm.IsDisposed, String.Join(" | ", UI.Messages))
@@ -60,18 +60,23 @@ Public Class BelriVelSignOnTests
     <Fact>
     Public Sub RefusedSignInsSayWhyAndAreAudited()
         Db.AddUser("LOCKEDUSER", "Good1!pass", pLocked:="Y")
-        Using tmpForm = OpenSignOn()
+        Threading.Thread.CurrentThread.CurrentCulture = New Globalization.CultureInfo("en-GB") 'day-first dates
+        Using tmpForm = OpenSignOn(pCNN:=Db.CNN.Replace("server=", "Server=").TrimEnd(";"c)) 'the key's case and the last ";" as a user may write them
             Assert.Equal("Invalid UserName", SignIn(tmpForm, "NOBODY", "x"))
             Assert.Equal("User LOCKEDUSER is locked.", SignIn(tmpForm, "LOCKEDUSER", "Good1!pass"))
             Assert.True(tmpForm.Visible)
         End Using
         Assert.Equal(1L, CLng(Db.Exec("SELECT COUNT(*) FROM AuditLog WHERE Action = 'LOGIN_FAILED' AND UserID = 'NOBODY' AND After LIKE '%Invalid UserName%'")))
+        Assert.Equal(Today, CDate(Db.Exec("SELECT DateTime FROM AuditLog WHERE UserID = 'NOBODY'")).Date)
     End Sub
 
     <Fact>
     Public Sub WrongPasswordsLockTheUserAfterTheConfiguredTries()
         Db.AddUser("TRIER", "Good1!pass")
+        Db.AddUser("MISTYPER", "Good1!pass")
         Using tmpForm = OpenSignOn()
+            Assert.Equal("Invalid password for UserID.", SignIn(tmpForm, "MISTYPER", "bad")) 'another user's tries count for that user
+            Assert.Equal("Invalid password for UserID.", SignIn(tmpForm, "MISTYPER", "bad"))
             Assert.Equal("Invalid password for UserID.", SignIn(tmpForm, "TRIER", "bad"))
             Assert.Equal("Invalid password for UserID.", SignIn(tmpForm, "TRIER", "bad"))
             Assert.Equal("User TRIER has been locked.", SignIn(tmpForm, "TRIER", "bad"))
@@ -137,6 +142,10 @@ Public Class BelriVelSignOnTests
             tmpForm.timConnect.Enabled = False 'what timIni_Tick starts after Application.Exit would tick in the next tests
             tmpForm.timWait.Enabled = False
         End Using
+        Dim tmpNew = IO.Path.Combine(IO.Path.GetTempPath(), "mellafen-new.INI") 'told to create it, an INI object with nothing loaded makes it
+        IO.File.Delete(tmpNew)
+        Dim tmpLoad = Threading.Tasks.Task.Run(Function() New clsIni().LoadFile(tmpNew, True))
+        Assert.True(tmpLoad.Wait(10000) AndAlso tmpLoad.Result)
     End Sub
 
     <Fact>

@@ -49,18 +49,20 @@ Public Class VelnoVikConnectionsTests
         Using tmpForm = Open("Dev")
             Dim tmpEdit As New frmConnectionEdit
             tmpEdit.Show()
-            tmpEdit.txtName.Text = "Test" : tmpEdit.txtServer.Text = "srv2" : tmpEdit.txtUserID.Text = "u2" : tmpEdit.txtPassword.Text = "p2"
+            tmpEdit.txtName.Text = "Test" : tmpEdit.txtServer.Text = "srvé2" : tmpEdit.txtUserID.Text = "u2" : tmpEdit.txtPassword.Text = "p2"
             tmpEdit.chkGetLatest.Checked = False
+            cINI.Change("Trusted", "CNN", "server=t;database=SMXBASE;Trusted_Connection=yes") 'a connection with no password
             tmpEdit.cmdOK.PerformClick()
             Assert.Equal({"Dev", "Test"}, tmpForm.lvwCNN.Items.Cast(Of ListViewItem).Select(Function(i) i.Text))
             Dim tmpIni As New BelriVel.clsIni
             tmpIni.LoadFile(IniPath)
-            Assert.Equal("server=srv2;database=SMXBASE;User ID=u2;Password=p2", tmpIni.Find("Test", "CNN"))
+            Assert.Equal("server=srvé2;database=SMXBASE;User ID=u2;Password=p2", tmpIni.Find("Test", "CNN"))
             Assert.Equal("NO", tmpIni.Find("Test", "GETLATEST"))
+            Assert.Contains("CNN=server=t;database=SMXBASE;Trusted_Connection=yes", IO.File.ReadAllText(IniPath))
 
             tmpEdit = New frmConnectionEdit
             tmpEdit.Show()
-            tmpEdit.txtName.Text = "Other" : tmpEdit.txtServer.Text = "srv2" : tmpEdit.txtUserID.Text = "u2" : tmpEdit.txtPassword.Text = "p2"
+            tmpEdit.txtName.Text = "Other" : tmpEdit.txtServer.Text = "srvé2" : tmpEdit.txtUserID.Text = "u2" : tmpEdit.txtPassword.Text = "p2"
             tmpEdit.cmdOK.PerformClick()
             Assert.Equal("Item already exists with this connection", UI.Messages.Last())
             tmpEdit.Close()
@@ -128,6 +130,9 @@ Public Class VelnoVikConnectionsTests
         Dim tmpText = IO.File.ReadAllText(tmpPath)
         Assert.Contains("CNN=server=[ip_address];database=[db_name];User ID=[user_id];Password=", tmpText)
         Assert.Contains("LOCALBIN=" & IO.Path.GetDirectoryName(Application.StartupPath) & "\BIN\", tmpText)
+        IO.File.Delete(tmpPath) 'an INI object with nothing loaded makes the missing file it is told to create
+        Dim tmpLoad = Threading.Tasks.Task.Run(Function() New clsIni().LoadFile(tmpPath, True))
+        Assert.True(tmpLoad.Wait(10000) AndAlso tmpLoad.Result AndAlso IO.File.Exists(tmpPath))
     End Sub
 
     <Fact>

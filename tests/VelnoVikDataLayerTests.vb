@@ -42,15 +42,18 @@ Public Class VelnoVikDataLayerTests
         tmpCNN.Execute("DELETE FROM LocationMst WHERE Name IN ('O''Brien', 'Jones''')")
         tmpCNN.Execute("INSERT INTO LocationMst (Name, DefaultLocation) VALUES ('O''Brien', 'N'), ('Jones''', 'N')")
         Assert.Equal(1, tmpCNN.Open("SELECT * FROM LocationMst WHERE Name = 'Jones'' AND DefaultLocation = 'N'").Tables(0).Rows.Count)
-        'a reader still open on the shared connection: Open retries the query alone once it is closed
+        Assert.Equal(2, tmpCNN.Open("SELECT * FROM LocationMst WHERE Name IN ('O'Brien', 'Jones'')").Tables(0).Rows.Count)
+        'a reader still open on the shared connection: Open retries the query alone, twice, until it is closed
         Dim tmpReader = New SqlClient.SqlCommand("SELECT Name FROM LocationMst", tmpCNN.gCNN).ExecuteReader()
-        Threading.Tasks.Task.Delay(200).ContinueWith(Sub(t) tmpReader.Close())
+        Threading.Tasks.Task.Delay(800).ContinueWith(Sub(t) tmpReader.Close())
         Assert.Equal(1, tmpCNN.Open("SELECT * FROM LocationMst WHERE Name = 'O'Brien' AND DefaultLocation = 'N'").Tables(0).Rows.Count)
         Dim tmpSchema = tmpCNN.OpenSchema("SELECT * FROM LocationMst")
         Assert.Equal(0, tmpSchema.Tables(0).Rows.Count)
         Assert.Equal({"Name", "DefaultLocation"}, tmpSchema.Tables(0).Columns.Cast(Of DataColumn).Select(Function(c) c.ColumnName))
         Assert.Equal("SMXBASE", New clsCN(Db.CNN).Database)
         Assert.Empty(UI.Messages)
+        'in batch mode a connection that fails reaches the caller, with no dialog to wait for an answer
+        Assert.ThrowsAny(Of SqlClient.SqlException)(Function() New clsCNN(Db.CNN.Replace("Password=Mellafen#1", "Password=wrong"), True))
     End Sub
 
     <Fact>
@@ -87,10 +90,21 @@ Public Class VelnoVikDataLayerTests
         Assert.Equal("OK", tmpDS.ExecuteNonQueryCEH(tmpDS.Row_AddOrUpdate_IfExists_SQL(tmpRow, "Acct", "ID")))
         Assert.Equal(1L, CLng(Db.Exec("SELECT COUNT(*) FROM PatientHistory WHERE Acct = 'A3' AND Note = 'updated'")))
         Assert.StartsWith("ERROR: ", tmpDS.ExecuteNonQueryCEH("UPDATE NoSuchTable SET x = 1"))
+        Dim tmpLocationDS As New clsDS("LocationMst|NOCACHE", Db.CNN) 'the statement is built for the instance's own table
+        tmpRow = tmpLocationDS.Row_New()
+        tmpRow("Name") = "WEST" : tmpRow("DefaultLocation") = "N"
+        Assert.Equal("OK", tmpLocationDS.ExecuteNonQueryCEH(tmpLocationDS.Row_AddOrUpdate_IfExists_SQL(tmpRow, "Name")))
+        Assert.Equal("N", Db.Exec("SELECT DefaultLocation FROM LocationMst WHERE Name = 'WEST'"))
         Using tmpReader = tmpDS.ExecuteReader("SELECT Acct FROM PatientHistory ORDER BY Acct")
             Assert.True(tmpReader.Read())
             Assert.Equal("A1", tmpReader(0))
         End Using
         Assert.Empty(UI.Messages)
+        UI.OnDialog = Sub(f) 'a statement that fails shows the error dialog
+                          UI.Messages.Add(CType(f, frmBTErr).lblError.Text)
+                          CType(f, frmBTErr).cmdRetry.PerformClick()
+                      End Sub
+        tmpDS.ExecuteNonQuery("UPDATE NoSuchTable SET x = 1")
+        Assert.Contains("NoSuchTable", UI.Messages.Single())
     End Sub
 End Class

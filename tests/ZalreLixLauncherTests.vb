@@ -98,7 +98,7 @@ Public Class ZalreLixLauncherTests
             Assert.Equal("Invalid Password", tmpForm.lblError.Text)
             tmpForm.txtPassword.Text = "wrong"
             tmpForm.cmdSignIn.PerformClick()
-            Assert.Equal("Unable to sign in. Please try again.", tmpForm.lblError.Text)
+            Assert.Equal("The user name or password is incorrect", tmpForm.lblError.Text)
         End Using
         Db.StartXNet("xnet-nodb.json")
         Using tmpForm = SignIn("LAUNCHUSER", "Launch1!x")

@@ -145,7 +145,7 @@ Public Class frmMain
             Dim vStart As New ProcessStartInfo()
             vStart.FileName = vExePath
             ' PASS USERNAME/PASSWORD
-            vStart.Arguments = "-u=" & txtUserID.Text & " -p=" & txtPassword.Text
+            vStart.Arguments = "-u=""" & txtUserID.Text.Replace("""", "\""") & """ -p=""" & txtPassword.Text.Replace("""", "\""") & """"
             Process.Start(vStart)
 
 
@@ -355,7 +355,7 @@ Public Class frmMain
         Catch ex As PlatformNotSupportedException 'no Windows ACLs on this system
             Exit Sub
         End Try
-        vFileSecurity.AddAccessRule(New FileSystemAccessRule(New System.Security.Principal.SecurityIdentifier(System.Security.Principal.WellKnownSidType.WorldSid, Nothing), FileSystemRights.FullControl, InheritanceFlags.ContainerInherit Or InheritanceFlags.ObjectInherit, PropagationFlags.NoPropagateInherit, AccessControlType.Allow))
+        vFileSecurity.AddAccessRule(New FileSystemAccessRule(New System.Security.Principal.SecurityIdentifier(System.Security.Principal.WellKnownSidType.BuiltinUsersSid, Nothing), FileSystemRights.Modify, InheritanceFlags.ContainerInherit Or InheritanceFlags.ObjectInherit, PropagationFlags.NoPropagateInherit, AccessControlType.Allow))
         vDirInfo.SetAccessControl(vFileSecurity)
     End Sub
 

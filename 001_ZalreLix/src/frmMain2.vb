@@ -64,7 +64,7 @@ Public Class frmMain2
         Dim tmpCNN = GetCNNString(txtUserID.Text, txtPassword.Text)
 
         If tmpCNN = "" Then
-            lblError.Text = "Unable to sign in. Please try again."
+            If lblError.Text = "" Then lblError.Text = "Unable to sign in. Please try again." 'else the login service's reason
             lblError.Visible = True
             Exit Sub
         End If
@@ -473,7 +473,7 @@ L1:
             Exit Sub
         End Try
 
-        tmpac.AddAccessRule(New System.Security.AccessControl.FileSystemAccessRule(New System.Security.Principal.SecurityIdentifier(System.Security.Principal.WellKnownSidType.WorldSid, Nothing), System.Security.AccessControl.FileSystemRights.FullControl, System.Security.AccessControl.InheritanceFlags.ContainerInherit Or System.Security.AccessControl.InheritanceFlags.ObjectInherit,
+        tmpac.AddAccessRule(New System.Security.AccessControl.FileSystemAccessRule(New System.Security.Principal.SecurityIdentifier(System.Security.Principal.WellKnownSidType.BuiltinUsersSid, Nothing), System.Security.AccessControl.FileSystemRights.Modify, System.Security.AccessControl.InheritanceFlags.ContainerInherit Or System.Security.AccessControl.InheritanceFlags.ObjectInherit,
          System.Security.AccessControl.PropagationFlags.NoPropagateInherit, System.Security.AccessControl.AccessControlType.Allow))
         tmpinfo.SetAccessControl(tmpac)
 

@@ -64,8 +64,10 @@ Public Class clsCNN
             End If
         End If
 L0:
-        ' From here on, connection failures go to the error dialog instead of being passed over.
-        On Error GoTo L1
+        ' From here on, connection failures go to the error dialog instead of being passed over;
+        ' in batch mode they reach the caller. GoTo -1 ends an address-detection error first.
+        On Error GoTo -1
+        If pBatchMode Then On Error GoTo 0 Else On Error GoTo L1
         gCNNStr = pConnectionString
         gCNN.ConnectionString = pConnectionString
         gCNN.Open()
@@ -130,15 +132,15 @@ L1:
         If Err.Description.IndexOf("deadlock victim") > -1 And intTry <= 1 Then
             intTry += 1
             Thread.Sleep(500)
-            GoTo L0
+            Resume L0
         ElseIf Err.Description.IndexOf("open DataReader") > -1 And intTry <= 1 Then
             intTry += 1
             Thread.Sleep(500)
-            GoTo L0
+            Resume L0
         ElseIf Err.Description.IndexOf("ExecuteReader") > -1 And intTry <= 1 Then
             intTry += 1
             Thread.Sleep(500)
-            GoTo L0
+            Resume L0
         End If
 
         cFrmBTErr.ErrorEvent("", 6, "", "", "", 0, "SQL=" & pSQL)
@@ -186,7 +188,7 @@ L0:
 
     ''' <summary>
     ''' Doubles apostrophes inside string literals. A quote closes a literal only when followed by
-    ''' ")", " )", " and", " or", " order" or " group" (all lower or all upper case). Any other
+    ''' ")", ",", " )", " and", " or", " order" or " group" (all lower or all upper case). Any other
     ''' quote is doubled. Example: name='O'Brien' and x=1 becomes name='O''Brien' and x=1.
     ''' </summary>
     Private Function FixQuote(ByVal pSQL As String) As String
@@ -201,6 +203,7 @@ L0:
             If bInQuotedString Then
                 bFixIt = True
                 If Mid(strSQL, intfo + 1, 1) = ")" Then bFixIt = False
+                If Mid(strSQL, intfo + 1, 1) = "," Then bFixIt = False
                 If Mid(strSQL, intfo + 1, 2) = " )" Then bFixIt = False
                 If Mid(strSQL, intfo + 1, 4) = " and" Then bFixIt = False
                 If Mid(strSQL, intfo + 1, 4) = " AND" Then bFixIt = False
@@ -267,16 +270,16 @@ L1:
         If Err.Description.IndexOf("deadlock victim") > -1 And intTry <= 1 Then
             intTry += 1
             Thread.Sleep(500)
-            GoTo L0
+            Resume L0
         ElseIf Err.Description.IndexOf("There is already an open DataReader associated with this Connection") > -1 And intTry <= 2 Then
             intTry += 1
             Thread.Sleep(3000)
-            GoTo L0
+            Resume L0
         ElseIf Err.Description.IndexOf("ExecuteNonQuery requires an open and available Connection") > -1 And intTry <= 2 Then
             intTry += 1
             Thread.Sleep(3000)
             ReOpen()
-            GoTo L0
+            Resume L0
         ElseIf Err.Description.IndexOf("Cannot insert duplicate key in object 'dbo.JobLog'") > -1 Then
             'do nothing
         Else

@@ -98,6 +98,7 @@ Partial Public Class clsDS
                         CNN.Close()
                     End If
                 Catch ex As Exception
+                    CNN.Close()
                     If InStr(UCase(Err.Description), "GENERAL NETWORK ERROR") > 0 Or InStr(UCase(Err.Description), "ERROR CONNECTING TO SQL") > 0 Then
                         NetworkError()
                         Continue While
@@ -139,6 +140,7 @@ Partial Public Class clsDS
 
     Public Sub Row_Add(ByRef r As DataRow)
         Try
+            If CNN.State <> 1 Then CNN.Open() 'left open, so that Identity reads @@IDENTITY in the insert's session
             DS.Tables(0).Rows.Add(r)
             DA.Update(DS, DS.Tables(0).TableName)
         Catch EX As SqlException
@@ -174,6 +176,8 @@ Partial Public Class clsDS
                 Else
                     If Not gBatchMode Then
                         cFrmBTErr.ErrorEvent("", 6, "", "", "", 0, "")
+                    Else
+                        EventLog_Write("Fill", Err.Description & " SQL= " & pSql, EventLogEntryType.Error)
                     End If
                 End If
             Finally
@@ -211,6 +215,8 @@ Partial Public Class clsDS
                 Else
                     If Not gBatchMode Then
                         cFrmBTErr.ErrorEvent("", 6, "", "", "", 0, "")
+                    Else
+                        EventLog_Write("DS_Get", Err.Description & " SQL= " & pSql, EventLogEntryType.Error)
                     End If
                 End If
             Finally
@@ -250,12 +256,12 @@ Start:
 L1:     If InStr(UCase(Err.Description), "GENERAL NETWORK ERROR") > 0 Or InStr(UCase(Err.Description), "ERROR CONNECTING TO SQL") > 0 Then
             If Not gBatchMode Then
                 NetworkError()
-                GoTo Start
+                Resume Start
             Else
                 If x <= 3 Then
                     x = x + 1
                     Threading.Thread.Sleep(3000)
-                    GoTo Start
+                    Resume Start
                 Else
                     EventLog_Write("Row_Get", Err.Description & " SQL= " & pSql, EventLogEntryType.Error)
                 End If
@@ -263,7 +269,7 @@ L1:     If InStr(UCase(Err.Description), "GENERAL NETWORK ERROR") > 0 Or InStr(U
         ElseIf Err.Description.IndexOf("deadlock victim") > -1 And x <= 1 Then
             x = x + 1
             Threading.Thread.Sleep(500)
-            GoTo Start
+            Resume Start
         Else
             If Not gBatchMode Then
                 cFrmBTErr.pProc = "clsDataSet:Row_Get"
@@ -317,12 +323,12 @@ Start:
 L1:     If InStr(UCase(Err.Description), "GENERAL NETWORK ERROR") > 0 Or InStr(UCase(Err.Description), "ERROR CONNECTING TO SQL") > 0 Then
             If Not gBatchMode Then
                 NetworkError()
-                GoTo Start
+                Resume Start
             Else
                 If x <= 3 Then
                     x = x + 1
                     Threading.Thread.Sleep(3000)
-                    GoTo Start
+                    Resume Start
                 Else
                     EventLog_Write("Row_GetOrCreate", Err.Description & " SQL= " & pSql, EventLogEntryType.Error)
                 End If
@@ -330,7 +336,7 @@ L1:     If InStr(UCase(Err.Description), "GENERAL NETWORK ERROR") > 0 Or InStr(U
         ElseIf Err.Description.IndexOf("deadlock victim") > -1 And x <= 1 Then
             x = x + 1
             Threading.Thread.Sleep(500)
-            GoTo Start
+            Resume Start
         Else
             If Not gBatchMode Then
                 cFrmBTErr.pProc = "clsDataSet:Row_GetOrCreate"
@@ -427,16 +433,16 @@ L1:     If InStr(UCase(Err.Description), "GENERAL NETWORK ERROR") > 0 Or InStr(U
 
         s = "IF NOT EXISTS (" + vbCrLf
         s = s + vbTab + "SELECT *" + vbCrLf
-        s = s + vbTab + "FROM PatientHistory" + vbCrLf
+        s = s + vbTab + "FROM " & Me.TableName + vbCrLf
         s = s + vbTab + "WHERE " & Where & vbCrLf
         s = s + ")" + vbCrLf
         s = s + "BEGIN" + vbCrLf
-        s = s + vbTab + "INSERT INTO PatientHistory(" & Cols & ")" & vbCrLf
+        s = s + vbTab + "INSERT INTO " & Me.TableName & "(" & Cols & ")" & vbCrLf
         s = s + vbTab + "VALUES (" & Values & ")" & vbCrLf
         s = s + "END" + vbCrLf
         s = s + "ELSE" + vbCrLf
         s = s + "BEGIN" + vbCrLf
-        s = s + vbTab + "UPDATE PatientHistory" + vbCrLf
+        s = s + vbTab + "UPDATE " & Me.TableName + vbCrLf
         s = s + vbTab + "SET " & Set_ & vbCrLf
         s = s + vbTab + "WHERE " & Where & vbCrLf
         s = s + "END" + vbCrLf
@@ -456,12 +462,12 @@ Start:
 L1:     If InStr(UCase(Err.Description), "GENERAL NETWORK ERROR") > 0 Or InStr(UCase(Err.Description), "ERROR CONNECTING TO SQL") > 0 Then
             If Not gBatchMode Then
                 NetworkError()
-                GoTo Start
+                Resume Start
             Else
                 If x <= 3 Then
                     x = x + 1
                     Threading.Thread.Sleep(3000)
-                    GoTo Start
+                    Resume Start
                 Else
                     EventLog_Write("Update", Err.Description, EventLogEntryType.Error)
                 End If
@@ -469,7 +475,7 @@ L1:     If InStr(UCase(Err.Description), "GENERAL NETWORK ERROR") > 0 Or InStr(U
         ElseIf Err.Description.IndexOf("deadlock victim") > -1 And x <= 1 Then
             x = x + 1
             Threading.Thread.Sleep(500)
-            GoTo Start
+            Resume Start
         Else
             If Not gBatchMode Then
                 cFrmBTErr.pProc = "clsDataSet:Update"
@@ -520,15 +526,16 @@ Start:
         If CMD.Connection IsNot Nothing Then CMD.Connection.Close()
         dr.Close()
         Exit Function
-L1:     If InStr(UCase(Err.Description), "GENERAL NETWORK ERROR") > 0 Or InStr(UCase(Err.Description), "ERROR CONNECTING TO SQL") > 0 Then
+L1:     If dr IsNot Nothing Then dr.Close()
+        If InStr(UCase(Err.Description), "GENERAL NETWORK ERROR") > 0 Or InStr(UCase(Err.Description), "ERROR CONNECTING TO SQL") > 0 Then
             If Not gBatchMode Then
                 NetworkError()
-                GoTo Start
+                Resume Start
             Else
                 If x <= 3 Then
                     x = x + 1
                     Threading.Thread.Sleep(3000)
-                    GoTo Start
+                    Resume Start
                 Else
                     EventLog_Write("Identity", Err.Description, EventLogEntryType.Error)
                 End If
@@ -537,7 +544,7 @@ L1:     If InStr(UCase(Err.Description), "GENERAL NETWORK ERROR") > 0 Or InStr(U
             ReOpen()
             x = x + 1
             Threading.Thread.Sleep(500)
-            GoTo Start
+            Resume Start
         Else
             If Not gBatchMode Then
                 cFrmBTErr.ErrorEvent("", 6, "", "", "", 0, "")
@@ -566,12 +573,12 @@ Start:
 L1:     If InStr(UCase(Err.Description), "GENERAL NETWORK ERROR") > 0 Or InStr(UCase(Err.Description), "ERROR CONNECTING TO SQL") > 0 Then
             If Not gBatchMode Then
                 NetworkError()
-                GoTo Start
+                Resume Start
             Else
                 If x <= 3 Then
                     x = x + 1
                     Threading.Thread.Sleep(3000)
-                    GoTo Start
+                    Resume Start
                 Else
                     EventLog_Write("ExecuteReader", Err.Description & " SQL=" & pSQL, EventLogEntryType.Error)
                 End If
@@ -613,6 +620,10 @@ L1:     If InStr(UCase(Err.Description), "GENERAL NETWORK ERROR") > 0 Or InStr(U
                             EventLog_Write("ExecuteNonQuery", Err.Description & "SQL=" & pSQL, EventLogEntryType.Error)
                         End If
                     End If
+                ElseIf Not gBatchMode Then
+                    cFrmBTErr.ErrorEvent("", 6, "", "", "", 0, "SQL=" & pSQL)
+                Else
+                    EventLog_Write("ExecuteNonQuery", Err.Description & "SQL=" & pSQL, EventLogEntryType.Error)
                 End If
             Finally
                 If CMD.Connection IsNot Nothing Then CMD.Connection.Close()
@@ -654,12 +665,12 @@ Start:
 L1:     If InStr(UCase(Err.Description), "GENERAL NETWORK ERROR") > 0 Or InStr(UCase(Err.Description), "ERROR CONNECTING TO SQL") > 0 Then
             If Not gBatchMode Then
                 NetworkError()
-                GoTo Start
+                Resume Start
             Else
                 If x <= 3 Then
                     x = x + 1
                     Threading.Thread.Sleep(3000)
-                    GoTo Start
+                    Resume Start
                 Else
                     EventLog_Write("Row_Exists", Err.Description & "SQL=" & psql, EventLogEntryType.Error)
                 End If

@@ -248,7 +248,7 @@ L1:
         If Err.Description.IndexOf("deadlock victim") > -1 And vRetryCount <= 1 Then
             vRetryCount = vRetryCount + 1
             Threading.Thread.Sleep(500)
-            GoTo L0
+            Resume L0
         End If
 
         cFrmBTErr.pProc = "clsDataSet:Row_Get"
@@ -320,7 +320,7 @@ L1:
         If Err.Description.IndexOf("deadlock victim") > -1 And vRetryCount <= 1 Then
             vRetryCount = vRetryCount + 1
             Threading.Thread.Sleep(500)
-            GoTo L0
+            Resume L0
         End If
 
         cFrmBTErr.pProc = "clsDataSet:Row_GetOrCreate"
@@ -359,7 +359,7 @@ L1:
         If Err.Description.IndexOf("deadlock victim") > -1 And vRetryCount <= 1 Then
             vRetryCount = vRetryCount + 1
             Threading.Thread.Sleep(500)
-            GoTo L0
+            Resume L0
         End If
 
         cFrmBTErr.pProc = "clsDataSet:Update"
@@ -407,7 +407,7 @@ L1:
             ReOpen()
             vRetryCount = vRetryCount + 1
             Threading.Thread.Sleep(500)
-            GoTo L0
+            Resume L0
         End If
 
         cFrmBTErr.ErrorEvent("", 6)

@@ -93,11 +93,13 @@ Public Class clsIni
 L0:
         If Create Then
             Save(pFileName)
+            File.AppendAllText(pFileName, "") 'Save writes nothing while no entry is loaded
             Resume
         Else
             LoadFile = False
         End If
 L1:
+        FileClose(99)
 
     End Function
     Public Function read() As stIniValue
@@ -354,7 +356,7 @@ L0:
                 fs = New FileStream(pFileName, FileMode.Truncate)
             Else
                 fs = New FileStream(pFileName, FileMode.Create)
-                Shell("CACLS """ & pFileName & """ /t /e /g Users:F", AppWinStyle.MinimizedFocus)
+                Shell("CACLS """ & pFileName & """ /t /e /g Users:C", AppWinStyle.MinimizedFocus)
             End If
 
 
@@ -374,7 +376,7 @@ L0:
     End Sub
     Public Function StringToArray(vString As String) As Byte()
 
-        Return System.Text.Encoding.ASCII.GetBytes(vString)
+        Return System.Text.Encoding.Default.GetBytes(vString) 'the code page that LoadFile's LineInput reads
 
     End Function
     Public Function ArrayToString(vArray() As Byte) As String
@@ -430,7 +432,7 @@ L0:
         Next
         Ini(count).Item = ""
         Ini(count).Section = ""
-        Ini(count).Data = Ini(tempnum).Data
+        Ini(count).Data = ""
 
         count = count - 1
 
@@ -507,7 +509,7 @@ L0:
     End Sub
 
     Private Function EncryptPW(pCNN As String) As String
-        If Encrypt = False Or NoEncrypt = True Then
+        If Encrypt = False Or NoEncrypt = True Or pCNN.IndexOf("Password=") = -1 Then
             Return pCNN
         End If
 

@@ -175,16 +175,16 @@ Public Class frmConnectionEdit
         End If
 
         ' Create 2 entries of connection information; one for the named connection and one for the system entry.
-        cINI.Change(txtName.Text, "CNN", c)
+        cINI.Change(Trim(txtName.Text), "CNN", c)
         cINI.Change("SYSTEMEDX", "CNN", c)
 
-        cINI.Change(txtName.Text, "WAN", cmbWAN.Text)
+        cINI.Change(Trim(txtName.Text), "WAN", cmbWAN.Text)
         cINI.Change("SYSTEMEDX", "WAN", cmbWAN.Text)
         If chkGetLatest.Checked = True Then
-            cINI.Change(txtName.Text, "GETLATEST", "YES")
+            cINI.Change(Trim(txtName.Text), "GETLATEST", "YES")
             cINI.Change("SYSTEMEDX", "GETLATEST", "YES")
         Else
-            cINI.Change(txtName.Text, "GETLATEST", "NO")
+            cINI.Change(Trim(txtName.Text), "GETLATEST", "NO")
             cINI.Change("SYSTEMEDX", "GETLATEST", "NO")
         End If
 

@@ -49,7 +49,7 @@ Public Class frmConnections
         Dim dInfo As New DirectoryInfo(pPath) 'as the input directorypath for example "C:\1\"
         Try
             Dim dSecurity As DirectorySecurity = dInfo.GetAccessControl()
-            dSecurity.AddAccessRule(New FileSystemAccessRule(New SecurityIdentifier(WellKnownSidType.WorldSid, Nothing), FileSystemRights.FullControl, InheritanceFlags.ContainerInherit Or InheritanceFlags.ObjectInherit, PropagationFlags.NoPropagateInherit, AccessControlType.Allow))
+            dSecurity.AddAccessRule(New FileSystemAccessRule(New SecurityIdentifier(WellKnownSidType.BuiltinUsersSid, Nothing), FileSystemRights.Modify, InheritanceFlags.ContainerInherit Or InheritanceFlags.ObjectInherit, PropagationFlags.NoPropagateInherit, AccessControlType.Allow))
             dInfo.SetAccessControl(dSecurity)
         Catch ex As PlatformNotSupportedException 'no Windows ACLs on this system
         End Try

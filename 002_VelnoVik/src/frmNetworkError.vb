@@ -112,11 +112,14 @@ Public Class frmNetworkError
 
   ''' <summary>
   ''' Every close, even after a successful probe, probes again and is cancelled while the server
-  ''' fails to answer.
+  ''' fails to answer; the timer then goes on probing.
   ''' </summary>
   Private Sub frmNetworkError_Closing(sender As Object, e As System.ComponentModel.CancelEventArgs) Handles MyBase.Closing
 
-    If Not NetworkUp() Then e.Cancel = True
+    If Not NetworkUp() Then
+      e.Cancel = True
+      timCheckNetwork.Enabled = True
+    End If
 
   End Sub
 

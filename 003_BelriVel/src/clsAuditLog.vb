@@ -227,7 +227,7 @@ Public Class clsAuditLog
         strSQL = "INSERT INTO AuditLog (Type, DateTime, UserID, Action, Before, After, Reason)" & vbCrLf
         strSQL = strSQL & "VALUES ("
         strSQL = strSQL & "'" & Replace(pType, "'", "''") & "'," & vbCrLf
-        strSQL = strSQL & "'" & Now & "'," & vbCrLf
+        strSQL = strSQL & "'" & Now.ToString("s") & "'," & vbCrLf 'ISO 8601, read the same in every culture
         strSQL = strSQL & "'" & Replace(pUserID, "'", "''") & "'," & vbCrLf
         strSQL = strSQL & "'" & Replace(pAction, "'", "''") & "'," & vbCrLf
         strSQL = strSQL & "'" & Replace(pBefore, "'", "''") & "'," & vbCrLf

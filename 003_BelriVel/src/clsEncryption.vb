@@ -197,6 +197,7 @@ Public Class clsEncryption
                 Next
 
             End If
+            If nKey.Length > 24 Then ReDim Preserve nKey(23) 'TripleDES takes at most 24 bytes
             Return nKey
         End If
         Return key

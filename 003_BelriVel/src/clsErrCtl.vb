@@ -41,6 +41,7 @@ Public Class clsErrCtl
             Case "EXIT"
                 gTimExit.Interval = 3000
                 gTimExit.Enabled = True
+                DoDefault = False
                 If MsgBox(gMsg & vbNewLine & vbNewLine & "Program: " & gProg & "." & gMethod, MsgBoxStyle.RetryCancel) = MsgBoxResult.Retry Then
                     gRTN = "RETRY"
                 End If

@@ -77,12 +77,14 @@ Public Class clsIni
 OpenErr:
         If Create Then
             Me.Save(pFileName)
+            IO.File.AppendAllText(pFileName, "") 'Save writes nothing while no entry is loaded
             Resume
         End If
         LoadFile = False
         Exit Function
         '
 LoadErr:
+        FileClose(99)
         Exit Function
         '
     End Function
@@ -328,7 +330,7 @@ ErrHandler:
                 textfile = New IO.FileStream(pFileName, IO.FileMode.Truncate)
             Else
                 textfile = New IO.FileStream(pFileName, IO.FileMode.Create)
-                Shell("CACLS " & Chr(34) & pFileName & Chr(34) & " /t /e /g Users:F", AppWinStyle.MinimizedFocus, False)
+                Shell("CACLS " & Chr(34) & pFileName & Chr(34) & " /t /e /g Users:C", AppWinStyle.MinimizedFocus, False)
             End If
             textfile.Write(bytearray, 0, pBytecount + 1)
             textfile.Close()
@@ -350,7 +352,7 @@ ErrHandler:
 
 
     Public Function StringToArray(ByVal vString As String) As Byte()
-        StringToArray = System.Text.ASCIIEncoding.ASCII.GetBytes(vString)
+        StringToArray = System.Text.Encoding.Default.GetBytes(vString) 'the code page that LoadFile's LineInput reads
     End Function
 
     Public Function ArrayToString(ByVal vArray() As Byte) As String
@@ -401,7 +403,7 @@ ErrHandler:
         Next l
         Ini(count).Item = ""
         Ini(count).Section = ""
-        Ini(count).Data = Ini(l).Data
+        Ini(count).Data = ""
         count = count - 1
         Delete = True
         Exit Function
@@ -469,7 +471,7 @@ ErrHandler:
     End Sub
 
     Private Function EncryptPW(ByVal pCNN As String) As String
-        If Encrypt = False Or NoEncrypt = True Then Return pCNN
+        If Encrypt = False Or NoEncrypt = True Or pCNN.IndexOf("Password=") = -1 Then Return pCNN
         Dim returnval As String = pCNN
         Dim i, j As Integer
         Dim pw As String = ""

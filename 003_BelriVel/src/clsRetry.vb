@@ -59,6 +59,7 @@ Public Class clsRetry
     End Sub
 
     Private Sub gCmd_Click(sender As Object, e As EventArgs) Handles gCmd.Click
+        gTimNetworkUP.Enabled = False 'this retry replaces the pending one
         gRetryCount = 1
         CNN_Retry()
     End Sub

@@ -98,8 +98,8 @@ Public Class cntrlComboBox
         End If
 
         ' Writing Me.Text raises this control's TextChanged, which sets IgnoreGhostText, so after
-        ' the first edit focus no longer clears the text. Me.Text also mirrors the ghost text.
-        Me.Text = ComboBox1.Text
+        ' the first edit focus no longer clears the text. The ghost text is not mirrored.
+        If ComboBox1.Text <> GhostText Or GhostText = "" Then Me.Text = ComboBox1.Text
 
         If ComboBox1.Text <> GhostText Then
             ComboBox1.ForeColor = Me.ForeColor

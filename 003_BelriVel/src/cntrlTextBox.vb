@@ -56,17 +56,20 @@ Public Class cntrlTextBox
             ' fully covered.
             bitmap = New Bitmap(parentTextBox.Width, parentTextBox.Height)
             bufferGraphics = Graphics.FromImage(bitmap)
-            bufferGraphics.Clip = New Region(parentTextBox.ClientRectangle)
+            bufferGraphics.SetClip(parentTextBox.ClientRectangle)
             textBoxGraphics = Graphics.FromHwnd(parentTextBox.Handle)
             bufferGraphics.Clear(Color.White)
 
             ' The height of a sample string centres the hint vertically, e.g. height 25 and
             ' measured 17 gives y = 12.5 - 8.5 = 4.
             Dim lSize As SizeF = textBoxGraphics.MeasureString("TEST", parentTextBox.Font)
-            bufferGraphics.DrawString(_GhostText, parentTextBox.Font, New SolidBrush(Color.Gray), -1, CSng(parentTextBox.Height / 2 - lSize.Height / 2))
+            bufferGraphics.DrawString(_GhostText, parentTextBox.Font, Brushes.Gray, -1, CSng(parentTextBox.Height / 2 - lSize.Height / 2))
             textBoxGraphics.DrawImageUnscaled(bitmap, 0, 0)
             textBoxGraphics.Flush()
             bufferGraphics.Flush()
+            textBoxGraphics.Dispose() 'made again on each call
+            bufferGraphics.Dispose()
+            bitmap.Dispose()
 
         End Sub
         'here we are redirecting code to the directive that uses this nativewindow!
@@ -305,8 +308,8 @@ Public Class cntrlTextBox
     Public Sub Blink(ByVal pColor As Color)
         ' Blink 3 time change backcolor between pColor and existing
         BlinkColor = pColor
-        ' The colour is captured at start; the last tick restores it.
-        SavedBackColor = TextBox1.BackColor
+        ' The colour is captured at the first start; the last tick restores it.
+        If Not timBlink.Enabled Then SavedBackColor = TextBox1.BackColor
         BlinkCount = 0
         timBlink.Start()
     End Sub

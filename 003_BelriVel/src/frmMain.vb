@@ -84,7 +84,7 @@ Public Class frmMain
                     FlgLogin = True
                 End If
                 If InStr(CmdArgs(2), "-p=") > 0 Then
-                    Password = Split(CmdArgs(2), "=")(1)
+                    Password = Mid(CmdArgs(2), InStr(CmdArgs(2), "=") + 1)
                 End If
             End If
             If FlgLogin = False Then
@@ -104,13 +104,13 @@ Public Class frmMain
         End If
 
         gCNNStr = cINI.Find("MELLAFEN", "CNN", "", False)
-        I = InStr(gCNNStr, "server=")
-        I1 = InStr(I, gCNNStr, ";")
+        I = InStr(1, gCNNStr, "server=", CompareMethod.Text)
+        I1 = InStr(I + 1, gCNNStr & ";", ";")
 
-        gServer = Mid$(gCNNStr, I + 7, I1 - I - 7)
-        I = InStr(gCNNStr, "database=")
-        I1 = InStr(I, gCNNStr, ";")
-        gDatabase = Mid$(gCNNStr, I + 9, I1 - I - 9)
+        If I > 0 Then gServer = Mid$(gCNNStr, I + 7, I1 - I - 7)
+        I = InStr(1, gCNNStr, "database=", CompareMethod.Text)
+        I1 = InStr(I + 1, gCNNStr & ";", ";")
+        If I > 0 Then gDatabase = Mid$(gCNNStr, I + 9, I1 - I - 9)
     End Sub
 
     Private Sub timWait_Tick(sender As System.Object, e As System.EventArgs) Handles timWait.Tick
@@ -269,6 +269,7 @@ ErrorRtn:
 
     Public Sub cmdSignIn_Click(sender As System.Object, e As System.EventArgs) Handles cmdSignIn.Click
         Static SignInAttempts As Integer
+        Static SignInUser As String
         Dim Ds As DataSet
         Dim Dr As DataRow
         Dim S As String = ""
@@ -280,6 +281,8 @@ ErrorRtn:
         On Error GoTo ErrorRtn
 
         Me.Cursor = Cursors.WaitCursor
+        If UCase(txtUserID.Text) <> SignInUser Then SignInAttempts = 0 'the tries count for one user
+        SignInUser = UCase(txtUserID.Text)
         SignInAttempts = SignInAttempts + 1
         Ds = cCN.Open("SELECT * FROM SecUser WHERE UserID = '" & Replace(txtUserID.Text, "'", "''") & "' AND Status = 'ACTIVE'", 60)
         If Ds.Tables(0).Rows.Count > 0 Then
@@ -333,6 +336,8 @@ ErrorRtn:
 
                         End If
                     End If
+                Else
+                    CurrentSignInXNet = True 'no answer from XNet: the local password decides
                 End If
 
             End If
@@ -378,6 +383,7 @@ ErrorRtn:
                     cPwd.XNetLogin = XNetLogin
                     cPwd.XNetToken = token
                     cPwd.Show()
+                    Me.Cursor = Cursors.Default
                     Exit Sub
                 End If
             End If

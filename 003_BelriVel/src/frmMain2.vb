@@ -126,7 +126,7 @@ Public Class frmMain2
                     flgUserPass = True
                 End If
                 If InStr(arrArgs(2), "-p=") > 0 Then
-                    Password = Split(arrArgs(2), "=")(1)
+                    Password = Mid(arrArgs(2), InStr(arrArgs(2), "=") + 1)
                 End If
 
             End If
@@ -149,13 +149,13 @@ Public Class frmMain2
 
         gCNNStr = cINI.Find("MELLAFEN", "CNN", "", False)
 
-        intStart = InStr(gCNNStr, "server=")
-        intEnd = InStr(intStart, gCNNStr, ";")
+        intStart = InStr(1, gCNNStr, "server=", CompareMethod.Text)
+        intEnd = InStr(intStart + 1, gCNNStr & ";", ";")
 
-        gServer = Mid(gCNNStr, intStart + 7, intEnd - intStart - 7)
-        intStart = InStr(gCNNStr, "database=")
-        intEnd = InStr(intStart, gCNNStr, ";")
-        gDatabase = Mid(gCNNStr, intStart + 9, intEnd - intStart - 9)
+        If intStart > 0 Then gServer = Mid(gCNNStr, intStart + 7, intEnd - intStart - 7)
+        intStart = InStr(1, gCNNStr, "database=", CompareMethod.Text)
+        intEnd = InStr(intStart + 1, gCNNStr & ";", ";")
+        If intStart > 0 Then gDatabase = Mid(gCNNStr, intStart + 9, intEnd - intStart - 9)
 
 
     End Sub
@@ -347,6 +347,7 @@ ErrorHandler:
 
     Public Sub cmdSignIn_Click(ByVal sender As Object, ByVal e As System.EventArgs) Handles cmdSignIn.Click
         Static lngLoginAttempt As Integer
+        Static strLoginUser As String
         Dim rs As DataSet
         Dim rr As DataRow
 
@@ -360,6 +361,8 @@ ErrorHandler:
         On Error GoTo ErrorHandler
         cmdSignIn.Enabled = False
         Me.Cursor = Cursors.WaitCursor
+        If UCase(txtUserID.Text) <> strLoginUser Then lngLoginAttempt = 0 'the tries count for one user
+        strLoginUser = UCase(txtUserID.Text)
         lngLoginAttempt = lngLoginAttempt + 1
 
 
@@ -404,6 +407,8 @@ ErrorHandler:
                         End If
                     End If
 
+                Else
+                    flgRunLocalAuth = True 'no answer from XNet: the local password decides
                 End If
 
             End If

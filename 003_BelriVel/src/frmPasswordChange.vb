@@ -91,7 +91,7 @@ Public Class frmPasswordChange
                 gPasswordStrength = 2
             End If
 
-            If vHasNonAlphaNumeric = True And vHasNumber = False Then
+            If vHasNonAlphaNumeric = True Then
                 gPasswordStrength = 2
             End If
 
