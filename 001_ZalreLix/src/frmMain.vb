@@ -131,10 +131,10 @@ Public Class frmMain
             vExists = False
             vExePath = cINI.Find("CNNS", "SERVER", "", False)
             While vExePath <> "NOT FOUND"
-                If UCase(vExePath) = Trim(UCase("LAUNCHER")) Then vExists = True
+                If UCase(vExePath) = "LAUNCHER" Then vExists = True
                 vExePath = cINI.ReadEqual("CNNS", "SERVER")
             End While
-            If Not vExists Then cINI.Add("CNNS", "SERVER", Trim("LAUNCHER"))
+            If Not vExists Then cINI.Add("CNNS", "SERVER", "LAUNCHER")
 
             ' Change the connection string for the server
             cINI.Change("LAUNCHER", "CNN", vCNN)

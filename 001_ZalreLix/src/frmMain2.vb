@@ -15,7 +15,7 @@ Public Class frmMain2
     Private XNetClient As String = "YOUR_CLIENT_ID"
     Private XNetClientSecret As String = "YOUR_CLIENT_SECRET"
 
-    Private Sub frmMain_Load(sender As Object, e As EventArgs) Handles MyBase.Load
+    Private Sub frmMain2_Load(sender As Object, e As EventArgs) Handles MyBase.Load
 
         cFrmMain2 = Me
 
@@ -169,13 +169,13 @@ Startin:
 
         tmpS = cINI.Find("CNNS", "SERVER", "", False)
         While tmpS <> "NOT FOUND"
-            If UCase(tmpS) = Trim(UCase("LAUNCHER")) Then
+            If UCase(tmpS) = "LAUNCHER" Then
                 tmpLauncher = True
             End If
             tmpS = cINI.ReadEqual("CNNS", "SERVER")
         End While
         If tmpLauncher = False Then
-            cINI.Add("CNNS", "SERVER", Trim("LAUNCHER"))
+            cINI.Add("CNNS", "SERVER", "LAUNCHER")
         End If
         cINI.Change("LAUNCHER", "CNN", tmpCNN)
         cINI.Save("")
@@ -344,8 +344,8 @@ L1:
     End Function
     Private Function GetConnectionStringFromResponse(pConnectionString As String) As String
 
-        Dim outcmpCNN As String
-        outcmpCNN = ""
+        Dim outCNN As String
+        outCNN = ""
 
 
         Dim tmpConnectionList As List(Of clsConnection)
@@ -365,13 +365,13 @@ L1:
         Next
 
         If PortOpen(tmpInside) = True Then
-            outcmpCNN = tmpInside
+            outCNN = tmpInside
         ElseIf PortOpen(tmpOutside) = True Then
-            outcmpCNN = tmpOutside
+            outCNN = tmpOutside
         Else
-            outcmpCNN = "Database connection failed."
+            outCNN = "Database connection failed."
         End If
-        Return outcmpCNN
+        Return outCNN
 
     End Function
     Public Function DeserializeJson(Of T)(Json As String)
