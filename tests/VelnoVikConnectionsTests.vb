@@ -159,7 +159,7 @@ Public Class VelnoVikConnectionsTests
 
             Dim tmpLog = IO.Path.Combine(IO.Path.GetTempPath(), "mellafen-stubs.log")
             IO.File.WriteAllText(tmpLog, "")
-            tmpForm.clsINI.PerformClick()
+            tmpForm.cmdConfig.PerformClick()
             Assert.True(UI.PumpUntil(Function() IO.File.ReadAllText(tmpLog).Replace("\", "/").Contains("NOTEPAD.EXE " & IniPath), 10))
         End Using
     End Sub

@@ -192,41 +192,41 @@ L0:
     ''' quote is doubled. Example: name='O'Brien' and x=1 becomes name='O''Brien' and x=1.
     ''' </summary>
     Private Function FixQuote(ByVal pSQL As String) As String
-        Dim intfo As Integer
+        Dim intPos As Integer
         Dim bFixIt As Boolean
         Dim bInQuotedString As Boolean
         Dim strSQL As String
 
         strSQL = pSQL
-        intfo = InStr(strSQL, "'")
-        Do While intfo > 0
+        intPos = InStr(strSQL, "'")
+        Do While intPos > 0
             If bInQuotedString Then
                 bFixIt = True
-                If Mid(strSQL, intfo + 1, 1) = ")" Then bFixIt = False
-                If Mid(strSQL, intfo + 1, 1) = "," Then bFixIt = False
-                If Mid(strSQL, intfo + 1, 2) = " )" Then bFixIt = False
-                If Mid(strSQL, intfo + 1, 4) = " and" Then bFixIt = False
-                If Mid(strSQL, intfo + 1, 4) = " AND" Then bFixIt = False
-                If Mid(strSQL, intfo + 1, 3) = " or" Then bFixIt = False
-                If Mid(strSQL, intfo + 1, 3) = " OR" Then bFixIt = False
-                If Mid(strSQL, intfo + 1, 6) = " order" Then bFixIt = False
-                If Mid(strSQL, intfo + 1, 6) = " ORDER" Then bFixIt = False
-                If Mid(strSQL, intfo + 1, 6) = " group" Then bFixIt = False
-                If Mid(strSQL, intfo + 1, 6) = " GROUP" Then bFixIt = False
+                If Mid(strSQL, intPos + 1, 1) = ")" Then bFixIt = False
+                If Mid(strSQL, intPos + 1, 1) = "," Then bFixIt = False
+                If Mid(strSQL, intPos + 1, 2) = " )" Then bFixIt = False
+                If Mid(strSQL, intPos + 1, 4) = " and" Then bFixIt = False
+                If Mid(strSQL, intPos + 1, 4) = " AND" Then bFixIt = False
+                If Mid(strSQL, intPos + 1, 3) = " or" Then bFixIt = False
+                If Mid(strSQL, intPos + 1, 3) = " OR" Then bFixIt = False
+                If Mid(strSQL, intPos + 1, 6) = " order" Then bFixIt = False
+                If Mid(strSQL, intPos + 1, 6) = " ORDER" Then bFixIt = False
+                If Mid(strSQL, intPos + 1, 6) = " group" Then bFixIt = False
+                If Mid(strSQL, intPos + 1, 6) = " GROUP" Then bFixIt = False
                 If bFixIt = True Then
-                    strSQL = Left(strSQL, intfo) & "'" & Mid(strSQL, intfo + 1)
+                    strSQL = Left(strSQL, intPos) & "'" & Mid(strSQL, intPos + 1)
                     ' This steps onto the added quote, so the search goes on right after the new pair
                     ' and the added quote is not read as closing the literal.
-                    intfo = intfo + 1
+                    intPos = intPos + 1
                 Else
                     bInQuotedString = False
                 End If
             Else
                 bInQuotedString = True
             End If
-            intfo = InStr(intfo + 1, strSQL, "'")
+            intPos = InStr(intPos + 1, strSQL, "'")
             ' A quote that is the last character ends the scan without being examined.
-            If intfo = Len(strSQL) Then Exit Do
+            If intPos = Len(strSQL) Then Exit Do
         Loop
         FixQuote = strSQL
     End Function

@@ -69,7 +69,7 @@ Partial Public Class clsDS
             While True
 
                 Try
-                    If CNN.State <> 1 Then
+                    If CNN.State <> ConnectionState.Open Then
                         CNN.Open()
                     End If
                     DA = New SqlDataAdapter("select top 0 * from " + pFile, CNN)
@@ -94,7 +94,7 @@ Partial Public Class clsDS
                         cLORLEVONav.aDataset(x).DS = DS
                         cLORLEVONav.aDataset(x).CMD = CMD
                     End If
-                    If CNN.State = 1 Then
+                    If CNN.State = ConnectionState.Open Then
                         CNN.Close()
                     End If
                 Catch ex As Exception
@@ -120,8 +120,7 @@ Partial Public Class clsDS
     End Sub
 
     Private Sub NetworkError_Show()
-        Dim btn As System.Windows.Forms.DialogResult
-        btn = fNetworkError.ShowDialog()
+        fNetworkError.ShowDialog()
 
         Select Case fNetworkError.Action
             Case frmNetworkError.Actions.Retry
@@ -140,7 +139,7 @@ Partial Public Class clsDS
 
     Public Sub Row_Add(ByRef r As DataRow)
         Try
-            If CNN.State <> 1 Then CNN.Open() 'left open, so that Identity reads @@IDENTITY in the insert's session
+            If CNN.State <> ConnectionState.Open Then CNN.Open() 'left open, so that Identity reads @@IDENTITY in the insert's session
             DS.Tables(0).Rows.Add(r)
             DA.Update(DS, DS.Tables(0).TableName)
         Catch EX As SqlException
@@ -154,7 +153,7 @@ Partial Public Class clsDS
         hSQL = New SqlCommand(pSql, CNN)
         While True
             Try
-                If hSQL.Connection.State <> 1 Then hSQL.Connection.Open()
+                If hSQL.Connection.State <> ConnectionState.Open Then hSQL.Connection.Open()
                 hSQL.CommandTimeout = gCommandTimeout
                 DS.Clear()
                 DA.SelectCommand = hSQL
@@ -195,7 +194,7 @@ Partial Public Class clsDS
         hSQL = New SqlCommand(pSql, CNN)
         While True
             Try
-                If hSQL.Connection.State <> 1 Then hSQL.Connection.Open()
+                If hSQL.Connection.State <> ConnectionState.Open Then hSQL.Connection.Open()
                 DA.SelectCommand = hSQL
                 DA.Fill(hDS)
             Catch ex As Exception
@@ -239,7 +238,7 @@ Partial Public Class clsDS
         hSQL = New SqlCommand(pSql, CNN)
         On Error GoTo L1
 Start:
-        If hSQL.Connection.State <> 1 Then hSQL.Connection.Open()
+        If hSQL.Connection.State <> ConnectionState.Open Then hSQL.Connection.Open()
         If UCase(Mid(pSql, 1, 8)) = "SELECT *" Or UCase(Mid(pSql, 1, 14)) = "SELECT TOP 0 *" Then
             DS.Clear()
             DS.Tables.Clear()
@@ -289,7 +288,7 @@ L1:     If InStr(UCase(Err.Description), "GENERAL NETWORK ERROR") > 0 Or InStr(U
 
     Private Sub ReOpen()
         On Error Resume Next
-        If CNN.State = 0 Then CNN.Open()
+        If CNN.State = ConnectionState.Closed Then CNN.Open()
     End Sub
 
     Public Function Row_GetOrCreate(pSql As String, ByRef pFlgAdd As Boolean) As DataRow
@@ -301,7 +300,7 @@ L1:     If InStr(UCase(Err.Description), "GENERAL NETWORK ERROR") > 0 Or InStr(U
         hSQL = New SqlCommand(pSql, CNN)
         On Error GoTo L1
 Start:
-        If hSQL.Connection.State <> 1 Then hSQL.Connection.Open()
+        If hSQL.Connection.State <> ConnectionState.Open Then hSQL.Connection.Open()
         If UCase(Mid(pSql, 1, 8)) = "SELECT *" Then
             DS.Clear()
             DS.Tables.Clear()
@@ -454,7 +453,7 @@ L1:     If InStr(UCase(Err.Description), "GENERAL NETWORK ERROR") > 0 Or InStr(U
         Dim x As Integer
         On Error GoTo L1
 Start:
-        If DA.SelectCommand.Connection.State <> 1 Then DA.SelectCommand.Connection.Open()
+        If DA.SelectCommand.Connection.State <> ConnectionState.Open Then DA.SelectCommand.Connection.Open()
         DA.Update(DS, DS.Tables(0).TableName)
         If DA.SelectCommand.Connection IsNot Nothing Then DA.SelectCommand.Connection.Close()
 
@@ -498,7 +497,7 @@ L1:     If InStr(UCase(Err.Description), "GENERAL NETWORK ERROR") > 0 Or InStr(U
         Dim r As String
         On Error GoTo L1
 Start:
-        If CMD.Connection.State <> 1 Then CMD.Connection.Open()
+        If CMD.Connection.State <> ConnectionState.Open Then CMD.Connection.Open()
         CMD.CommandText = "select @@IDENTITY as 'Identity'"
         Dim dr As SqlDataReader
         dr = CMD.ExecuteReader
@@ -567,7 +566,7 @@ L1:     If dr IsNot Nothing Then dr.Close()
         On Error GoTo L1
 Start:
         Dim hCMD As New SqlCommand(pSQL, CNN)
-        If hCMD.Connection.State <> 1 Then hCMD.Connection.Open()
+        If hCMD.Connection.State <> ConnectionState.Open Then hCMD.Connection.Open()
         ExecuteReader = hCMD.ExecuteReader(CommandBehavior.CloseConnection)
         Exit Function
 L1:     If InStr(UCase(Err.Description), "GENERAL NETWORK ERROR") > 0 Or InStr(UCase(Err.Description), "ERROR CONNECTING TO SQL") > 0 Then
@@ -603,7 +602,7 @@ L1:     If InStr(UCase(Err.Description), "GENERAL NETWORK ERROR") > 0 Or InStr(U
         Dim x As Integer
         While True
             Try
-                If CMD.Connection.State <> 1 Then CMD.Connection.Open()
+                If CMD.Connection.State <> ConnectionState.Open Then CMD.Connection.Open()
                 CMD.CommandText = pSQL
                 CMD.ExecuteNonQuery()
             Catch ex As Exception
@@ -635,7 +634,7 @@ L1:     If InStr(UCase(Err.Description), "GENERAL NETWORK ERROR") > 0 Or InStr(U
     Public Function ExecuteNonQueryCEH(pSQL As String) As String
         Dim e As System.Exception
         Try
-            If CMD.Connection.State <> 1 Then CMD.Connection.Open()
+            If CMD.Connection.State <> ConnectionState.Open Then CMD.Connection.Open()
             CMD.CommandText = pSQL
             CMD.ExecuteNonQuery()
             ExecuteNonQueryCEH = "OK"
@@ -652,7 +651,7 @@ L1:     If InStr(UCase(Err.Description), "GENERAL NETWORK ERROR") > 0 Or InStr(U
         Dim fCMD As New SqlCommand(psql, CNN)
 Start:
         On Error GoTo L1
-        If fCMD.Connection.State <> 1 Then fCMD.Connection.Open()
+        If fCMD.Connection.State <> ConnectionState.Open Then fCMD.Connection.Open()
         DA.SelectCommand = fCMD
         DA.Fill(fds)
         If fCMD.Connection IsNot Nothing Then fCMD.Connection.Close()
@@ -693,7 +692,7 @@ L1:     If InStr(UCase(Err.Description), "GENERAL NETWORK ERROR") > 0 Or InStr(U
     End Function
 
     Private Sub EventLog_Write(pSub As String, pEntry As String, pType As EventLogEntryType, Optional pStage As String = "")
-        Dim x As String
+        Dim tmpEntry As String
         Dim e As System.Exception
 
         Try
@@ -704,11 +703,11 @@ L1:     If InStr(UCase(Err.Description), "GENERAL NETWORK ERROR") > 0 Or InStr(U
                 tmpLog = New EventLog
             End If
             tmpLog.Source = "clsCN"
-            x = pSub & ": " & pEntry
+            tmpEntry = pSub & ": " & pEntry
             If pStage <> "" Then
-                x = x & " Stage=" & pStage
+                tmpEntry = tmpEntry & " Stage=" & pStage
             End If
-            tmpLog.WriteEntry(x, pType)
+            tmpLog.WriteEntry(tmpEntry, pType)
         Catch e
         End Try
     End Sub

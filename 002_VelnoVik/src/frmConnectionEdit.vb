@@ -1,9 +1,7 @@
-Imports BTCore
-
 Public Class frmConnectionEdit
     Public gName As String
 
-    Private Sub frmEdit_Load(ByVal sender As System.Object, ByVal e As System.EventArgs) Handles MyBase.Load
+    Private Sub frmConnectionEdit_Load(ByVal sender As System.Object, ByVal e As System.EventArgs) Handles MyBase.Load
         Dim A As String
         Dim AStart As Integer
         Dim AEnd As Integer

@@ -22,7 +22,7 @@ Partial Class frmConnections
     Friend WithEvents chkStart As System.Windows.Forms.CheckBox
     Friend WithEvents chkAllow As System.Windows.Forms.CheckBox
     Friend WithEvents cmdShort As System.Windows.Forms.Button
-    Friend WithEvents clsINI As System.Windows.Forms.Button
+    Friend WithEvents cmdConfig As System.Windows.Forms.Button
 
     'Required by the Windows Form Designer
     Private components As System.ComponentModel.IContainer
@@ -41,7 +41,7 @@ Partial Class frmConnections
         Me.cmdAdd = New System.Windows.Forms.Button()
         Me.chkStart = New System.Windows.Forms.CheckBox()
         Me.chkAllow = New System.Windows.Forms.CheckBox()
-        Me.clsINI = New System.Windows.Forms.Button()
+        Me.cmdConfig = New System.Windows.Forms.Button()
         Me.cmdShort = New System.Windows.Forms.Button()
         Me.cmdOK = New System.Windows.Forms.Button()
         Me.Panel1.SuspendLayout()
@@ -128,17 +128,17 @@ Partial Class frmConnections
         Me.chkAllow.TabIndex = 9
         Me.chkAllow.Text = "Allow Multisession"
         '
-        'clsINI
+        'cmdConfig
         '
-        Me.clsINI.Anchor = CType((System.Windows.Forms.AnchorStyles.Bottom Or System.Windows.Forms.AnchorStyles.Left), System.Windows.Forms.AnchorStyles)
-        Me.clsINI.Image = My.Resources.Resources.Config
-        Me.clsINI.ImageAlign = System.Drawing.ContentAlignment.TopCenter
-        Me.clsINI.Location = New System.Drawing.Point(352, 264)
-        Me.clsINI.Name = "clsINI"
-        Me.clsINI.Size = New System.Drawing.Size(76, 48)
-        Me.clsINI.TabIndex = 11
-        Me.clsINI.Text = "Config"
-        Me.clsINI.TextAlign = System.Drawing.ContentAlignment.BottomCenter
+        Me.cmdConfig.Anchor = CType((System.Windows.Forms.AnchorStyles.Bottom Or System.Windows.Forms.AnchorStyles.Left), System.Windows.Forms.AnchorStyles)
+        Me.cmdConfig.Image = My.Resources.Resources.Config
+        Me.cmdConfig.ImageAlign = System.Drawing.ContentAlignment.TopCenter
+        Me.cmdConfig.Location = New System.Drawing.Point(352, 264)
+        Me.cmdConfig.Name = "cmdConfig"
+        Me.cmdConfig.Size = New System.Drawing.Size(76, 48)
+        Me.cmdConfig.TabIndex = 11
+        Me.cmdConfig.Text = "Config"
+        Me.cmdConfig.TextAlign = System.Drawing.ContentAlignment.BottomCenter
         '
         'cmdShort
         '
@@ -168,7 +168,7 @@ Partial Class frmConnections
         '
         Me.AutoScaleBaseSize = New System.Drawing.Size(5, 13)
         Me.ClientSize = New System.Drawing.Size(462, 326)
-        Me.Controls.Add(Me.clsINI)
+        Me.Controls.Add(Me.cmdConfig)
         Me.Controls.Add(Me.cmdShort)
         Me.Controls.Add(Me.chkAllow)
         Me.Controls.Add(Me.chkStart)

@@ -9,9 +9,9 @@ Public Class frmConnections
     Private ProgramDir As String
     Private IniPath As String
 
-    Private Sub frmMain_Load(ByVal sender As Object, ByVal e As System.EventArgs) Handles MyBase.Load
+    Private Sub frmConnections_Load(ByVal sender As Object, ByVal e As System.EventArgs) Handles MyBase.Load
         Dim F As String
-        Dim aa As Boolean
+        Dim NewIni As Boolean
         Application.DoEvents()
         If cFrmBTErr Is Nothing Then cFrmBTErr = New frmBTErr
         cFrmConnections = Me
@@ -28,7 +28,7 @@ Public Class frmConnections
         If Not System.IO.File.Exists(IniPath) Then        'If doesn't exist, make a new one
             cINI.Change("MELLAFEN", "CNN", "server=[ip_address];database=[db_name];User ID=[user_id];Password=[password]")
             cINI.Change("MELLAFEN", "LOCALBIN", LocalBIN)
-            aa = True
+            NewIni = True
         End If
         cINI.Encrypt = False
         cINI.LoadFile(IniPath, True)
@@ -36,7 +36,7 @@ Public Class frmConnections
         F = cINI.Find("MELLAFEN", "MULTISESSION", "", False)
         If F = "YES" Then chkAllow.Checked = True
         lvwCNN_Build()
-        If aa Then
+        If NewIni Then
             SetFilePermissions(LocalBIN)
             SetFilePermissions(Application.StartupPath)
             SetFilePermissions(IniPath)
@@ -55,19 +55,18 @@ Public Class frmConnections
         End Try
     End Sub
     Private Sub RemoveWindowsINI(ByVal pWinDir As String, ByVal pAppDataDir As String)
-        Dim sSql As String
         Dim sCmdLine As String
         Dim sBat As String
         Dim sPath As String
         If InStr(pWinDir, """") > 0 OrElse InStr(pWinDir, vbCr) > 0 OrElse InStr(pWinDir, vbLf) > 0 Then Exit Sub
-        sSql = "del """ & Replace(pWinDir, "%", "%%") & "Mellafen.ini""" & vbCrLf & vbCrLf & "exit"
+        sBat = "del """ & Replace(pWinDir, "%", "%%") & "Mellafen.ini""" & vbCrLf & vbCrLf & "exit"
         sCmdLine = "remINI.bat"
         sPath = pAppDataDir & sCmdLine
         Try
             If File.Exists(sPath) Then
                 File.Delete(sPath)
             End If
-            File.WriteAllText(sPath, sSql)
+            File.WriteAllText(sPath, sBat)
             Dim Info As New ProcessStartInfo()
             With Info
                 .UseShellExecute = True
@@ -224,7 +223,7 @@ Public Class frmConnections
         Return True
     End Function
 
-    Private Sub clsINI_Click(ByVal sender As System.Object, ByVal e As System.EventArgs) Handles clsINI.Click
+    Private Sub clsINI_Click(ByVal sender As System.Object, ByVal e As System.EventArgs) Handles cmdConfig.Click
         Shell("NOTEPAD.EXE """ & IniPath & """", AppWinStyle.NormalFocus)
         Me.Close()
     End Sub
