@@ -14,17 +14,17 @@ Public Class clsCN
 
     End Sub
     Public Sub New(ByVal pConnectionString As String)
-        Dim a As Integer
-        Dim nZ As String
+        Dim nPos As Integer
+        Dim nMaskedCNN As String
 
         gCNN = New SqlClient.SqlConnection()
         On Error GoTo Err_New
 
-        a = InStr(pConnectionString, "Password=")
-        If a > 0 Then
-            nZ = Mid(pConnectionString, 1, a + 8) & "*****"
+        nPos = InStr(pConnectionString, "Password=")
+        If nPos > 0 Then
+            nMaskedCNN = Mid(pConnectionString, 1, nPos + 8) & "*****"
         Else
-            nZ = pConnectionString
+            nMaskedCNN = pConnectionString
 
         End If
         gCNN.ConnectionString = pConnectionString
@@ -36,7 +36,7 @@ Public Class clsCN
 
         Exit Sub
 Err_New:
-        cErrCtl.ErrorEvent("clsCN\New\Error CNN-" & nZ & " Err-" & Err.Number & vbCrLf & Err.Description)
+        cErrCtl.ErrorEvent("clsCN\New\Error CNN-" & nMaskedCNN & " Err-" & Err.Number & vbCrLf & Err.Description)
         Select Case cErrCtl.gRTN
             Case "RETRY"
                 Resume
@@ -53,7 +53,7 @@ Err_New:
 
         On Error GoTo Err_New
 
-        If gCNN.State <> 1 Then
+        If gCNN.State <> ConnectionState.Open Then
             gCNN.Open()
         End If
 
@@ -97,7 +97,7 @@ Err_New:
 
         On Error GoTo Err_New
 
-        If gCNN.State <> 1 Then
+        If gCNN.State <> ConnectionState.Open Then
             gCNN.Open()
         End If
 
@@ -124,7 +124,7 @@ Err_New:
 
         Dim vStr As Object
 
-        If gCNN.State <> 1 Then
+        If gCNN.State <> ConnectionState.Open Then
             gCNN.Open()
         End If
 

@@ -14,7 +14,7 @@ Public Class cntrlComboBox
     ''' <summary>
     ''' This hides the inherited KeyUp. Its sender is ComboBox1, not this control.
     ''' </summary>
-    Public Event KeyUp(ByVal sender As Object, ByVal e As KeyEventArgs)
+    Public Shadows Event KeyUp(ByVal sender As Object, ByVal e As KeyEventArgs)
 
     Sub New()
         InitializeComponent()
@@ -25,11 +25,11 @@ Public Class cntrlComboBox
         Draw()
     End Sub
 
-    Private Sub cntrlTextBox_Load(sender As Object, e As EventArgs) Handles MyBase.Load
+    Private Sub cntrlComboBox_Load(sender As Object, e As EventArgs) Handles MyBase.Load
         IsLoaded = True
     End Sub
 
-    Private Sub cntrlTextBox_Paint(sender As Object, e As PaintEventArgs) Handles Me.Paint
+    Private Sub cntrlComboBox_Paint(sender As Object, e As PaintEventArgs) Handles Me.Paint
         Draw(e.Graphics)
     End Sub
 
@@ -125,7 +125,7 @@ Public Class cntrlComboBox
         End If
     End Sub
 
-    Private Sub cntrlTextBox_TextChanged(sender As Object, e As EventArgs) Handles MyBase.TextChanged
+    Private Sub cntrlComboBox_TextChanged(sender As Object, e As EventArgs) Handles MyBase.TextChanged
         ShowGhostText = False
         IgnoreGhostText = True
 
@@ -133,7 +133,7 @@ Public Class cntrlComboBox
         ComboBox1.Select(ComboBox1.Text.Length, 0)
     End Sub
 
-    Private Sub cntrlTextBox_KeyDown(sender As Object, e As KeyEventArgs) Handles MyBase.KeyDown
+    Private Sub cntrlComboBox_KeyDown(sender As Object, e As KeyEventArgs) Handles MyBase.KeyDown
         ComboBox1.Focus()
     End Sub
 

@@ -77,7 +77,7 @@ Public Class cntrlTextBox
             CustomPaint()
         End Sub
 
-        Private Sub parentTextBox_GotFocus(ByVal sender As Object, ByVal e As EventArgs) Handles parentTextBox.MouseDown
+        Private Sub parentTextBox_MouseDown(ByVal sender As Object, ByVal e As EventArgs) Handles parentTextBox.MouseDown
             CustomPaint()
         End Sub
 
@@ -173,7 +173,7 @@ Public Class cntrlTextBox
         End Set
     End Property
 
-    Public Event KeyUp(ByVal sender As System.Object, ByVal e As System.Windows.Forms.KeyEventArgs)
+    Public Shadows Event KeyUp(ByVal sender As System.Object, ByVal e As System.Windows.Forms.KeyEventArgs)
     Public Event TextHasChanged()
     Public Sub New()
 
@@ -256,7 +256,7 @@ Public Class cntrlTextBox
             r.X = BorderSize + InternalPadding
             r.Y = BorderSize + InternalPadding
             ' The icon side equals Me.Height minus border and padding, which is TextBox1.Height,
-            ' the space reserved at 262.
+            ' the space reserved for it above.
             r.Width = Me.Height - (BorderSize * 2) - (InternalPadding * 2)
             r.Height = Me.Height - (BorderSize * 2) - (InternalPadding * 2)
 
@@ -330,7 +330,7 @@ Public Class cntrlTextBox
         End If
     End Sub
 
-    Public Sub [Select](ByVal pStart As Integer, ByVal pLength As Integer)
+    Public Shadows Sub [Select](ByVal pStart As Integer, ByVal pLength As Integer)
         TextBox1.Select(pStart, pLength)
     End Sub
 

@@ -301,7 +301,6 @@ Public Class frmDiagnostic
             Dim _Path As New GraphicsPath
 
             _Path.StartFigure()
-            _Path.StartFigure()
             _Path.AddArc(0, 0, gEdge, gEdge, 180, 90)
 
             _Path.AddLine(gEdge, 0, pControl.Width - gEdge, 0)

@@ -275,7 +275,7 @@ ErrorRtn:
         Dim S As String = ""
         Dim result As XNetSimple.XNetSimpleLoginManager.HttpResponseModel = Nothing
         Dim token As XNetSimple.XNetSimpleLoginManager.TokenModel = Nothing
-        Dim CurrentSignInXNet As Boolean = True
+        Dim RunLocalAuth As Boolean = True
 
 
         On Error GoTo ErrorRtn
@@ -297,7 +297,7 @@ ErrorRtn:
             'when true = migration to xnet login mgr, then if XNetClient blank, skip
             'if user's xnetuser is 0, skip checking login mgrs (for now)
             If XNetClient <> "" AndAlso Dr("XNetUserId") <> 0 Then
-                CurrentSignInXNet = False
+                RunLocalAuth = False
 
                 XNetLogin = New XNetSimpleLoginManager("https://login.example/signin")
                 result = XNetLogin.AuthenticateUser(XNetClient, XNetClientSecret, txtUserID.Text, txtPassword.Text, NavNetID)
@@ -307,7 +307,7 @@ ErrorRtn:
                 If result IsNot Nothing Then
                     If result.StatusCode = Net.HttpStatusCode.ServiceUnavailable Then
 
-                        CurrentSignInXNet = True
+                        RunLocalAuth = True
                     Else
                         'handle non 200s thru 299s
 
@@ -316,12 +316,12 @@ ErrorRtn:
                             If result.ResponseModel.Message = "User does not exist" Then
                                 'first time logins
                                 'User does not exist - try login against LORLEVO Server directly.
-                                CurrentSignInXNet = True
+                                RunLocalAuth = True
                             Else
 
                                 If result.ResponseModel.Message = "Location not valid for user" Then
                                     'these messages are coming from the login mgr
-                                    CurrentSignInXNet = True
+                                    RunLocalAuth = True
                                 Else
                                     'xnet has valid user and parameters and password is wrong,
                                     'warn user
@@ -332,17 +332,17 @@ ErrorRtn:
                         Else
                             token = result.ResponseModel
                             UpdateLocalPassword()
-                            CurrentSignInXNet = False
+                            RunLocalAuth = False
 
                         End If
                     End If
                 Else
-                    CurrentSignInXNet = True 'no answer from XNet: the local password decides
+                    RunLocalAuth = True 'no answer from XNet: the local password decides
                 End If
 
             End If
 
-            If CurrentSignInXNet Then
+            If RunLocalAuth Then
                 If Not IsDBNull(Dr("PasswordEncrypted")) Then
                     If UCase(txtPassword.Text) <> UCase(cEncryption.Decrypt(Dr("PasswordEncrypted"), "")) Then
                         If PasswordLockout > 0 And SignInAttempts >= PasswordLockout Then
@@ -445,7 +445,7 @@ ErrorRtn:
     Private Sub StartSystem(pUserID As String, pPassword As String, pLocation As String)
         Dim NavApp As Object
         Dim DLL As System.Reflection.Assembly
-        Dim Obj As Type
+        Dim NavType As Type
         Dim Method As System.Reflection.MethodInfo
         Dim args(1) As Object
         Dim fsargs(3) As Object
@@ -462,12 +462,12 @@ ErrorRtn:
         cINI.Save("")
 
         DLL = System.Reflection.Assembly.LoadFrom(gLocalFilePath)
-        Obj = DLL.GetType("SMXNAV.SMXNAV")
-        Method = Obj.GetMethod("BELRIVEL_SIGNON")
+        NavType = DLL.GetType("SMXNAV.SMXNAV")
+        Method = NavType.GetMethod("BELRIVEL_SIGNON")
 
         args(0) = Me
         args(1) = True
-        NavApp = Activator.CreateInstance(Obj, args)
+        NavApp = Activator.CreateInstance(NavType, args)
 
         fsargs(0) = UCase(pUserID)
         fsargs(1) = pPassword

@@ -15,7 +15,7 @@ Public Class frmMain2
     Public FlgIgnorePasswordChange As Boolean = False
 
     Private gExeDateTime As DateTime
-    Private Sub frmMain_Load(ByVal sender As System.Object, ByVal e As System.EventArgs) Handles MyBase.Load
+    Private Sub frmMain2_Load(ByVal sender As System.Object, ByVal e As System.EventArgs) Handles MyBase.Load
         cFrmMain2 = Me
         lblStatus.Text = ""
 
@@ -222,16 +222,16 @@ Public Class frmMain2
 
 
             MMStatus = New Label
-            Dim rstSMXNAV As DataSet
-            Dim rrSMXNAV As DataRow
+            Dim rstBelriVel As DataSet
+            Dim rrBelriVel As DataRow
             Dim pDateTime As DateTime
-            rstSMXNAV = cCN.Open("SELECT Datetime FROM Programs WHERE  Environment = '" & Replace(gEnvironment, "'", "''") & "' AND ProgramName = 'BelriVel.exe' and STATUS = 'ACTIVE'", 60)
-            If rstSMXNAV.Tables(0).Rows.Count = 0 Then
+            rstBelriVel = cCN.Open("SELECT Datetime FROM Programs WHERE  Environment = '" & Replace(gEnvironment, "'", "''") & "' AND ProgramName = 'BelriVel.exe' and STATUS = 'ACTIVE'", 60)
+            If rstBelriVel.Tables(0).Rows.Count = 0 Then
                 MsgBox("BelriVel.modMain : Unable to find BelriVel.exe")
                 Return
             End If
-            rrSMXNAV = rstSMXNAV.Tables(0).Rows(0)
-            pDateTime = rrSMXNAV!DateTime
+            rrBelriVel = rstBelriVel.Tables(0).Rows(0)
+            pDateTime = rrBelriVel!DateTime
 
             If Format(pDateTime, "MM/dd/yy hh:mm") <> Format(gExeDateTime, "MM/dd/yy hh:mm") Then
                 MMGetLatest(Application.StartupPath & "\", "BelriVel.exe", "EXE")
@@ -612,8 +612,6 @@ ErrorHandler:
     End Sub
 
     Private Sub timClose_Tick(ByVal sender As Object, ByVal e As System.EventArgs) Handles timClose.Tick
-        Dim startPath As String
-        startPath = gBelriVelPath
         Dim folderPath As String = Environment.GetFolderPath(Environment.SpecialFolder.DesktopDirectory) & "\"
         CreateShortCut(gBelriVelPath, folderPath, "Mellafen")
 
@@ -621,7 +619,7 @@ ErrorHandler:
         CreateShortCut(gBelriVelPath, folderPath, "Mellafen")
 
         Dim startInfo As ProcessStartInfo = New ProcessStartInfo()
-        startInfo.FileName = startPath
+        startInfo.FileName = gBelriVelPath
         startInfo.Arguments = "-u=""" & UserID & """ -p=" & Password
         Process.Start(startInfo)
         Me.Close()

@@ -116,7 +116,7 @@ Public Class frmPasswordChange
 
 
     Private Sub cmdSave_Click(sender As Object, e As EventArgs) Handles cmdSave.Click
-        Dim lRowAuth As XNetSimpleLoginManager.HttpResponseModel = Nothing
+        Dim lAuthResponse As XNetSimpleLoginManager.HttpResponseModel = Nothing
         If cSecUser Is Nothing Then
             cSecUser = New clsDS("SECUSER", cCN)
         End If
@@ -149,8 +149,8 @@ Public Class frmPasswordChange
         End If
 
         Dim lDs As DataSet = cCN.Open("SELECT TOP " & gPasswordPreviousCheck & " PasswordEncrypted FROM SecPrevPass WHERE UserID = '" & Replace(gUserID, "'", "''") & "' ORDER BY DateTime DESC", 60)
-        For Each lRows As DataRow In lDs.Tables(0).Rows
-            If UCase(txtPassword.Text) = UCase(cEncryption.Decrypt(lRows("PasswordEncrypted"), "")) Then
+        For Each lPrevRow As DataRow In lDs.Tables(0).Rows
+            If UCase(txtPassword.Text) = UCase(cEncryption.Decrypt(lPrevRow("PasswordEncrypted"), "")) Then
                 MsgBox("Password has been used previously")
                 Exit Sub
 
@@ -181,28 +181,28 @@ Public Class frmPasswordChange
         End If
 
         If XNetLogin IsNot Nothing And lRow("XNetUserId") <> 0 And XNetToken Is Nothing Then
-            lRowAuth = XNetLogin.AuthenticateUser(XNetClient, XNetClientSecret, txtUserID.Text, txtOldPassword.Text, NavNetID)
-            If lRowAuth IsNot Nothing Then
-                If lRowAuth.StatusCode = HttpStatusCode.ServiceUnavailable Then
+            lAuthResponse = XNetLogin.AuthenticateUser(XNetClient, XNetClientSecret, txtUserID.Text, txtOldPassword.Text, NavNetID)
+            If lAuthResponse IsNot Nothing Then
+                If lAuthResponse.StatusCode = HttpStatusCode.ServiceUnavailable Then
                     MsgBox("Unable to update password at this time")
                     Me.Close()
                     Exit Sub
-                ElseIf lRowAuth.StatusCode <> HttpStatusCode.OK Then
-                    If lRowAuth.ResponseModel.Message = "User does not exist" Then
+                ElseIf lAuthResponse.StatusCode <> HttpStatusCode.OK Then
+                    If lAuthResponse.ResponseModel.Message = "User does not exist" Then
                         MsgBox("Unable to update password at this time. User does not exist.")
                         Me.Close()
                     Else
-                        If lRowAuth.ResponseModel.Message = "Location not valid for user" Then
+                        If lAuthResponse.ResponseModel.Message = "Location not valid for user" Then
                             MsgBox("Unable to update password at this time. Location not valid for user.")
                             Me.Close()
                         Else
-                            MsgBox("Unable to update password at this time." & vbCrLf & lRowAuth.ResponseModel.Message & " - XNet")
+                            MsgBox("Unable to update password at this time." & vbCrLf & lAuthResponse.ResponseModel.Message & " - XNet")
                             Me.Close()
                         End If
                     End If
                     Exit Sub
                 Else
-                    XNetToken = lRowAuth.ResponseModel
+                    XNetToken = lAuthResponse.ResponseModel
                 End If
             End If
         End If
