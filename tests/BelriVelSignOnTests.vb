@@ -75,11 +75,12 @@ Public Class BelriVelSignOnTests
         Db.AddUser("TRIER", "Good1!pass")
         Db.AddUser("MISTYPER", "Good1!pass")
         Using tmpForm = OpenSignOn()
-            Assert.Equal("Invalid password for UserID.", SignIn(tmpForm, "MISTYPER", "bad")) 'another user's tries count for that user
+            Assert.Equal("Invalid password for UserID.", SignIn(tmpForm, "TRIER", "bad")) 'each user's tries count for that user, also when names alternate
+            Assert.Equal("Invalid password for UserID.", SignIn(tmpForm, "MISTYPER", "bad"))
             Assert.Equal("Invalid password for UserID.", SignIn(tmpForm, "MISTYPER", "bad"))
             Assert.Equal("Invalid password for UserID.", SignIn(tmpForm, "TRIER", "bad"))
-            Assert.Equal("Invalid password for UserID.", SignIn(tmpForm, "TRIER", "bad"))
             Assert.Equal("User TRIER has been locked.", SignIn(tmpForm, "TRIER", "bad"))
+            Assert.Equal("User MISTYPER has been locked.", SignIn(tmpForm, "MISTYPER", "bad"))
         End Using
         Assert.Equal("Y", Db.Exec("SELECT Locked FROM SecUser WHERE UserID = 'TRIER'"))
     End Sub

@@ -268,8 +268,8 @@ ErrorRtn:
     End Sub
 
     Public Sub cmdSignIn_Click(sender As System.Object, e As System.EventArgs) Handles cmdSignIn.Click
-        Static SignInAttempts As Integer
-        Static SignInUser As String
+        Static SignInCounts As New Dictionary(Of String, Integer) 'the tries count for each user, whatever names come between
+        Dim SignInAttempts As Integer
         Dim Ds As DataSet
         Dim Dr As DataRow
         Dim S As String = ""
@@ -281,9 +281,9 @@ ErrorRtn:
         On Error GoTo ErrorRtn
 
         Me.Cursor = Cursors.WaitCursor
-        If UCase(txtUserID.Text) <> SignInUser Then SignInAttempts = 0 'the tries count for one user
-        SignInUser = UCase(txtUserID.Text)
+        SignInCounts.TryGetValue(UCase(txtUserID.Text), SignInAttempts)
         SignInAttempts = SignInAttempts + 1
+        SignInCounts(UCase(txtUserID.Text)) = SignInAttempts
         Ds = cCN.Open("SELECT * FROM SecUser WHERE UserID = '" & Replace(txtUserID.Text, "'", "''") & "' AND Status = 'ACTIVE'", 60)
         If Ds.Tables(0).Rows.Count > 0 Then
             Dr = Ds.Tables(0).Rows(0)

@@ -346,8 +346,8 @@ ErrorHandler:
     End Sub
 
     Public Sub cmdSignIn_Click(ByVal sender As Object, ByVal e As System.EventArgs) Handles cmdSignIn.Click
-        Static lngLoginAttempt As Integer
-        Static strLoginUser As String
+        Static lngLoginAttempts As New Dictionary(Of String, Integer) 'the tries count for each user, whatever names come between
+        Dim lngLoginAttempt As Integer
         Dim rs As DataSet
         Dim rr As DataRow
 
@@ -361,9 +361,9 @@ ErrorHandler:
         On Error GoTo ErrorHandler
         cmdSignIn.Enabled = False
         Me.Cursor = Cursors.WaitCursor
-        If UCase(txtUserID.Text) <> strLoginUser Then lngLoginAttempt = 0 'the tries count for one user
-        strLoginUser = UCase(txtUserID.Text)
+        lngLoginAttempts.TryGetValue(UCase(txtUserID.Text), lngLoginAttempt)
         lngLoginAttempt = lngLoginAttempt + 1
+        lngLoginAttempts(UCase(txtUserID.Text)) = lngLoginAttempt
 
 
         rs = cCN.Open("SELECT * FROM SecUser WHERE UserID = '" & Replace(txtUserID.Text, "'", "''") & "' AND Status = 'ACTIVE'", 60)
